@@ -1,0 +1,59 @@
+Partial Public Class frmDevice6000
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents chkDispSpace As System.Windows.Forms.CheckBox
+    Friend WithEvents txtUserPasswd As System.Windows.Forms.TextBox
+    Friend WithEvents chkEnablePasswd As System.Windows.Forms.CheckBox
+    Friend WithEvents txtMaintePasswd As System.Windows.Forms.TextBox
+    Friend WithEvents chkPasswdProtection As System.Windows.Forms.CheckBox
+    Friend WithEvents chkEnableMaintePasswd As System.Windows.Forms.CheckBox
+    Friend WithEvents chkLeakCO As System.Windows.Forms.CheckBox
+    Friend WithEvents nudContrast As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents chkInverse As System.Windows.Forms.CheckBox
+    Friend WithEvents TabPage4 As System.Windows.Forms.TabPage
+    Friend WithEvents cmbDestination As System.Windows.Forms.ComboBox
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents Panel3 As System.Windows.Forms.Panel
+    Friend WithEvents chkAlarm As System.Windows.Forms.CheckBox
+    Friend WithEvents cmbLangauge As System.Windows.Forms.ComboBox
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents cmbDateForm As System.Windows.Forms.ComboBox
+    Friend WithEvents Label28 As System.Windows.Forms.Label
+    Friend WithEvents nudMandown3 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents nudMandown2 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents nudMandown1 As System.Windows.Forms.NumericUpDown
+    Friend WithEvents txtInertAlarm As System.Windows.Forms.TextBox
+    Friend WithEvents Label27 As System.Windows.Forms.Label
+    Friend WithEvents Label20 As System.Windows.Forms.Label
+    Friend WithEvents Label18 As System.Windows.Forms.Label
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents txtInertWarning As System.Windows.Forms.TextBox
+    Friend WithEvents chkPanic As System.Windows.Forms.CheckBox
+    Friend WithEvents chkMandown As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCSA As System.Windows.Forms.CheckBox
+    Friend WithEvents chkKeySound As System.Windows.Forms.CheckBox
+    Friend WithEvents chkDESAuto As System.Windows.Forms.CheckBox
+    Friend WithEvents chkInert As System.Windows.Forms.CheckBox
+    Friend WithEvents txtPID_FULL As System.Windows.Forms.TextBox
+    Friend WithEvents txtPID_F As System.Windows.Forms.TextBox
+    Friend WithEvents Label36 As System.Windows.Forms.Label
+    Friend WithEvents Label32 As System.Windows.Forms.Label
+    Friend WithEvents txtPIDNo As System.Windows.Forms.TextBox
+    Friend WithEvents Label37 As System.Windows.Forms.Label
+    Friend WithEvents txtPID_FC As System.Windows.Forms.TextBox
+    Friend WithEvents grpPID As System.Windows.Forms.GroupBox
+    Friend WithEvents pnlOption4 As System.Windows.Forms.Panel
+    Friend WithEvents cmbSensorOnOff As System.Windows.Forms.ComboBox
+    Friend WithEvents nudConfirmation As System.Windows.Forms.NumericUpDown
+    Friend WithEvents Label39 As System.Windows.Forms.Label
+    Friend WithEvents Label40 As System.Windows.Forms.Label
+    Friend WithEvents cmbUnit As System.Windows.Forms.ComboBox
+    Friend WithEvents TabPage5 As System.Windows.Forms.TabPage
+    Friend WithEvents pnlOption5 As System.Windows.Forms.Panel
+    Friend WithEvents chkCalInitialGo As System.Windows.Forms.CheckBox
+    Friend WithEvents chkBumpInitialGo As System.Windows.Forms.CheckBox
+    Friend WithEvents chkSensorLifeWarning As System.Windows.Forms.CheckBox
+
+End Class

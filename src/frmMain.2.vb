@@ -1,0 +1,14 @@
+Imports System.IO.Ports
+Imports Microsoft.Win32
+Imports System.Management
+
+
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+#Region " Windows Form Designer generated code "
+
+#End Region
+
+
+End Class
