@@ -20,6 +20,29 @@ Public MustInherit Class BaseCommunication
   Protected Const NAK As Char = ChrW(&H15) ' 0x15 : Negative Acknowledge
   Protected Const CR As Char = ChrW(&HD) ' 0xD : Menu Go to Top
   Protected Const SUBS As Char = ChrW(&H1A) ' 0x1A : Next Menu
+
+  ' Other names the cradle and detector classes use for the same codes
+  Protected Const vbStx As Char = STX
+  Protected Const vbEtx As Char = ETX
+  Protected Const vbEot As Char = EOT
+  Protected Const vbAck As Char = ACK
+  Protected Const vbNak As Char = NAK
+  Protected Const vbSub As Char = SUBS
+  Protected Const gEOT As Char = EOT
+  Protected Const gACK As Char = ACK
+  Protected Const chEOT As Char = EOT
+  Protected Const chACK As Char = ACK
+  Protected Const CHR_EOT As Char = EOT
+  Protected Const CHR_ACK As Char = ACK
+  Protected Const CHR_NAK As Char = NAK
+  Protected Const _ACK As Integer = &H6
+
+  ' Receive errors, returned negated (-1 timeout, -2 checksum, -3 NAK, -4 header, -5 SUB)
+  Protected Const rtnErrRcvTimeOut As Integer = 1
+  Protected Const rtnErrRcvCheckSum As Integer = 2
+  Protected Const rtnErrRcvResponseError As Integer = 3
+  Protected Const rtnErrRcvHeader As Integer = 4
+  Protected Const rtnErrCancelDownload As Integer = 5
 #End Region
 
 #Region "Const Definitions"

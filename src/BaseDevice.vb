@@ -107,6 +107,48 @@ Public MustInherit Class BaseDevice
         AlarmCheckFail
         AlarmCheckSuccess
         SelectStandby
+        ' Steps shown for a cradle status of &HFF (frmMain.6.vb). They start at 32 so they never
+        ' equal a state above or a PendingAutoFlag bit below.
+        POWER_ON = 32
+        HORIZONTAL_IN
+        HORIZONTAL_OUT
+        EXHAUST_IN
+        EXHAUST_OUT
+        POWER_OFF
+        SELF_ZERO_START
+        SELF_ZERO_END
+        SPAN_CHECK_START
+        SPAN_CHECK_END
+        CONNECTED
+        ' PendingAutoFlag bit values under the names frmMain.12.vb uses (same bits as EnumAutoFlag).
+        DownloadLogs = 1
+        BumpMode = 2
+        AlarmCheck = 4
+        CalibrationTest = 8
+        BumpTest = 16
+    End Enum
+    ''' <summary>
+    ''' Bits of PendingAutoFlag: 1 download, 2 bump on docking, 4 scheduled auto process, 8
+    ''' calibration due, 16 bump due.
+    ''' </summary>
+    Public Enum EnumAutoFlag As Short
+        NOAUTO = 1
+        BUMP = 2
+        ALARMCHECK = 4
+        CALIBRATION = 8
+        DOWNLOAD = 16
+    End Enum
+    ''' <summary>
+    ''' Detector states BusyState treats as free; compared with Status.
+    ''' </summary>
+    Public Enum EnumStatus
+        Standby
+        Measuring
+        Logging
+        Measurerate
+        Calibrate
+        Readlog
+        GotoOFF
     End Enum
     Protected m_SensorCount As Short = 0
     Protected m_SensorCmdCount As Short = 0
@@ -395,6 +437,15 @@ Public MustInherit Class BaseDevice
     Friend MustOverride Function InsertDeviceLog(ByVal typ As Integer, ByVal newID As Long, ByVal logOleDB As General.OleDbCon, ByVal GetTime As Date) As Integer
     Friend MustOverride Sub Prepare_read()
     Friend MustOverride Sub Insert_table_data(ByVal newID As Long, ByVal logOleDB As General.OleDbCon)
+    Public MustOverride Function UserPasswdRead() As Integer
+
+    ''' <summary>
+    ''' Reads the second alarm latching (pattern) setting. Only the CX-5 has one; other models
+    ''' return -1.
+    ''' </summary>
+    Public Overridable Function AlarmLatching2ndRead() As Integer
+        Return -1
+    End Function
 
 #End Region
 
@@ -1260,6 +1311,229 @@ Public MustInherit Class BaseDevice
             Return m_factor(idx)
         End Get
     End Property
+
+#End Region
+
+#Region "=== Interval events (shared by GX6000 and CX5) ==="
+    Protected Structure GasIntervalEventType
+        Dim SeqNo As Long                   'int64 SeqNo
+
+        Dim Dates As Date                   'double Date
+        Dim Gas1Event As Integer            'int8 Gas1Event
+        Dim Gas2Event As Integer            'int8 Gas2Event
+        Dim Gas3Event As Integer            'int8 Gas3Event
+        Dim Gas4Event As Integer            'int8 Gas4Event
+        Dim Gas5Event As Integer            'int8 Gas5Event
+        Dim Gas6Event As Integer            'int8 Gas6Event
+
+        Dim BaseDate As Date                'double BaseDate
+        Dim CommonData As String
+    End Structure
+
+    ' Event rows of the interval being read, and how many of them are used.
+    Protected GasEvents(2048) As GasIntervalEventType
+    Protected mEventCount As Long      'GX-6000の総ﾚｺｰﾄﾞ数
+
+    ''' <summary>
+    ''' Events from different gases that share the same timestamp are packed into one row, one slot
+    ''' per gas. A slot still at -101 is free. Returns the row index used.
+    ''' </summary>
+    Protected Function AddEvents(ByVal GasNo As Integer, _
+                                     ByVal Dates As Date, _
+                                     ByVal EventNo As Long, _
+                                     ByVal BaseDate As Date, _
+                                     ByVal CommonDat As String) As Integer
+
+        Dim i As Integer
+        Dim pos As Integer = -1
+
+        Select Case GasNo
+            Case 0
+                ' This takes the first row with the same time whose slot for this gas is still
+                ' free. A repeat event for the same gas and time therefore starts a new row.
+                For i = 0 To mEventCount - 1
+                    If GasEvents(i).Dates = Dates Then
+                        If GasEvents(i).Gas1Event = -101 Then
+                            pos = i
+                            Exit For
+                        End If
+                    End If
+                Next
+
+            Case 1
+                For i = 0 To mEventCount - 1
+                    If GasEvents(i).Dates = Dates Then
+                        If GasEvents(i).Gas2Event = -101 Then
+                            pos = i
+                            Exit For
+                        End If
+                    End If
+                Next
+
+            Case 2
+                For i = 0 To mEventCount - 1
+                    If GasEvents(i).Dates = Dates Then
+                        If GasEvents(i).Gas3Event = -101 Then
+                            pos = i
+                            Exit For
+                        End If
+                    End If
+                Next
+
+            Case 3
+                For i = 0 To mEventCount - 1
+                    If GasEvents(i).Dates = Dates Then
+                        If GasEvents(i).Gas4Event = -101 Then
+                            pos = i
+                            Exit For
+                        End If
+                    End If
+                Next
+
+            Case 4
+                For i = 0 To mEventCount - 1
+                    If GasEvents(i).Dates = Dates Then
+                        If GasEvents(i).Gas5Event = -101 Then
+                            pos = i
+                            Exit For
+                        End If
+                    End If
+                Next
+
+            Case 5
+                For i = 0 To mEventCount - 1
+                    If GasEvents(i).Dates = Dates Then
+                        If GasEvents(i).Gas6Event = -101 Then
+                            pos = i
+                            Exit For
+                        End If
+                    End If
+                Next
+
+        End Select
+
+        ' If no row was found, a new row is appended at mEventCount with all six slots freed. A
+        ' GasNo outside 0–5 also lands here and fills no slot. mEventCount must stay below
+        ' GasEvents.Length.
+        If pos < 0 Then
+            pos = CInt(mEventCount)
+
+            GasEvents(pos).Gas1Event = -101
+            GasEvents(pos).Gas2Event = -101
+            GasEvents(pos).Gas3Event = -101
+            GasEvents(pos).Gas4Event = -101
+            GasEvents(pos).Gas5Event = -101
+            GasEvents(pos).Gas6Event = -101
+
+            mEventCount = mEventCount + 1
+        End If
+
+        Select Case GasNo
+            Case 0
+                ' CInt throws OverflowException if EventNo is outside the Integer range.
+                GasEvents(pos).Gas1Event = CInt(EventNo)
+            Case 1
+                GasEvents(pos).Gas2Event = CInt(EventNo)
+            Case 2
+                GasEvents(pos).Gas3Event = CInt(EventNo)
+            Case 3
+                GasEvents(pos).Gas4Event = CInt(EventNo)
+            Case 4
+                GasEvents(pos).Gas5Event = CInt(EventNo)
+            Case 5
+                GasEvents(pos).Gas6Event = CInt(EventNo)
+        End Select
+
+        GasEvents(pos).Dates = Dates
+
+        GasEvents(pos).BaseDate = BaseDate
+        GasEvents(pos).CommonData = CommonDat
+
+        Return pos
+
+    End Function
+    ''' <summary>
+    ''' Finds the LOG_HEAD row of this header (serial, user and station, plus the date and Types the
+    ''' header type selects). Returns its SEQNO, or -1 when there is none. trendError is set when the
+    ''' header's .Das trend file cannot be opened.
+    ''' </summary>
+	Protected Function CheckDuplicateHead(ByVal logOleDB As General.OleDbCon, ByVal typ As HeaderTypeEnums, ByVal serialNo As String, ByVal userID As String, ByVal stationID As String, ByVal dates As Date, ByVal sampling As Integer, ByVal names As String, ByVal folderID As String, ByRef trendError As Boolean) As Long
+		
+		Dim Reader As System.Data.Common.DbDataReader
+		Dim FN As Integer
+		Dim TrendFilePath As String
+		
+		
+		trendError = False
+		CheckDuplicateHead = 0
+		
+		
+		Dim strSQL As String = "Select SEQNO From Log_Head Where "
+		strSQL = strSQL & " SerialNo='" & g_ClsOther.ChkNullsQuotes(serialNo, 20) & "'"
+		strSQL = strSQL & " And UserID='" & g_ClsOther.ChkNullsQuotes(userID, 16) & "'"
+		strSQL = strSQL & " And StationID ='" & g_ClsOther.ChkNullsQuotes(stationID, 16) & "'"
+		
+		Select Case typ
+			
+			Case HeaderTypeEnums.enumHeadBump
+			Case HeaderTypeEnums.enumHeadInterval
+				strSQL = strSQL & " And Dates=#" & Format(dates, LocaleDateFormat) & "#"
+				If sampling = 0 Then
+					strSQL = strSQL & " And Types=" & 1 & ";"
+				Else
+					strSQL = strSQL & " And Types=" & 9 & ";"
+				End If
+			Case HeaderTypeEnums.enumHeadInstant 'Instant Cal
+				strSQL = strSQL & " And Dates=#" & Format(dates, LocaleDateFormat) & "#"
+				strSQL = strSQL & " And Types=" & 2 & ";"
+			Case HeaderTypeEnums.enumHeadManual
+				strSQL = strSQL & " And Types=" & 3 & ";"
+			Case HeaderTypeEnums.enumHeadTwa 'TWA
+				strSQL = strSQL & " And Types=" & 10 & ";"
+			Case HeaderTypeEnums.enumHeadManual_Bump 'On Demand Bump
+			Case HeaderTypeEnums.enumHeadBump_Auto
+				strSQL = strSQL & " And Types=" & 5 & ";"
+			Case HeaderTypeEnums.enumHeadMultiGas 'On Demand Multible Gas
+				strSQL = strSQL & " And Types=" & 6 & ";"
+			Case HeaderTypeEnums.enumHeadCylinder 'Cylinder
+				strSQL = strSQL & " And Types=" & 7 & ";"
+			Case HeaderTypeEnums.enumHeadResposeTest 'Auto Reponse Test
+				strSQL = strSQL & " And Types=" & 14 & ";"
+			Case HeaderTypeEnums.enumHeadAlarmCount
+				strSQL = strSQL & " And Dates=#" & Format(dates, LocaleDateFormat) & "#"
+				strSQL = strSQL & " And Types=" & 11 & ";"
+			Case HeaderTypeEnums.enumHeadTWAData
+				strSQL = strSQL & " And Dates=#" & Format(dates, LocaleDateFormat) & "#"
+				strSQL = strSQL & " And Types=" & 16 & ";"
+			Case HeaderTypeEnums.enumHeadCRV_Data
+				strSQL = strSQL & " And Dates=#" & Format(dates, LocaleDateFormat) & "#"
+				strSQL = strSQL & " And Types=" & 13 & ";"
+			Case HeaderTypeEnums.enumHeadAlarm
+			Case HeaderTypeEnums.enumHeadEvent ' Event Data
+		End Select
+		
+		
+		Reader = logOleDB.SelectSql(strSQL)
+		If Reader.Read Then
+			CheckDuplicateHead = Reader.GetValue(0)
+		Else
+			CheckDuplicateHead = -1
+		End If
+		Reader.Close()
+		
+		If names <> "" Then
+			Try
+				TrendFilePath = g_ClsStringHandler.GetMainFileName(g_Setting.DataLocation) & "_Trend\" & ValideName(Trim(serialNo)) & "\" & g_ClsOther.SwitchRL(folderID) & "\" & ValideName(names) & ".Das"
+				FN = FreeFile
+				FileOpen(FN, TrendFilePath, OpenMode.Binary, OpenAccess.ReadWrite)
+				FileClose(FN)
+				trendError = False
+			Catch ex As Exception
+				trendError = True
+			End Try
+		End If
+		
+	End Function
 
 #End Region
 

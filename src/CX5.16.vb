@@ -445,19 +445,6 @@ Partial Public Class CX5 : Inherits BaseDevice
         Public TWAtype As Integer
     End Structure
 
-    Private Structure GasIntervalEventType
-        Public SeqNo As Long
-        Public Dates As Date
-        Public Gas1Event As Integer
-        Public Gas2Event As Integer
-        Public Gas3Event As Integer
-        Public Gas4Event As Integer
-        Public Gas5Event As Integer
-        Public Gas6Event As Integer
-        Public BaseDate As Date
-        Public CommonData As String
-    End Structure
-
     Private Structure GasIntervalListDataType
         Public Names As String
         Public FullScale As Single

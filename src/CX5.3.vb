@@ -5,7 +5,7 @@ Imports System.Text
 Imports DockingPC2.General
 
 Partial Public Class CX5
-    Inherits BaseCommunication.BaseDevice
+    Inherits BaseDevice
 
     ' CX5 BU      Bump test conditions
     Public Function BumpCondRead() As Integer

@@ -20,7 +20,7 @@ Partial Public Class CX5
     '------------------------------------------------------------------------------------
     ' Write Station ID
     '------------------------------------------------------------------------------------
-    Public Function StationIDWrite(ByVal Station As String) As Integer
+    Public Overloads Function StationIDWrite(ByVal Station As String) As Integer
         Dim strCmd1 As String
         Dim strCmd2 As String
         Dim strCmd3 As String

@@ -444,7 +444,7 @@ Partial Public Class CX5
     ''' and serial number.
     ''' </summary>
     Private Sub Insert_ids(ByVal typ As Integer, ByVal newID As Long, ByVal logOleDB As General.OleDbCon, ByVal GetTime As Date)
-        Dim oleDR As OleDb.OleDbDataReader
+        Dim oleDR As System.Data.Common.DbDataReader
 
         Dim note As String = ""
         Dim ope As String = ""

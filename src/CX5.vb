@@ -10,7 +10,6 @@ Partial Public Class CX5
     Private tmpGasBase As GasIntervalBaseInfoType
     Private GasLists(2) As GasIntervalListDataType
     Private tmpGasLists(1) As GasIntervalListDataType
-    Private GasEvents(2048) As GasIntervalEventType
 
     Private mkDt(5) As Byte
 
@@ -19,7 +18,6 @@ Partial Public Class CX5
     Private curDate As Date
     Private mBinDumpPath As String
     Private mUnitEventCount As Long
-    Private mEventCount As Long
     Private GasDatas(128) As GasAlarmValuesType
     Private mDataCount As Long
     Private SettingDatas(112) As ChangeSettingType
@@ -192,7 +190,7 @@ Partial Public Class CX5
         cmdStr2 = cmd & "," & subcmd & "," & data
 
 
-        sendStr = Chr(STX) & cmdStr & remoteRS & mySlaveNo & acceptCode & cmdStr2 & Chr(ETX)
+        sendStr = STX & cmdStr & remoteRS & mySlaveNo & acceptCode & cmdStr2 & ETX
         sendStr = sendStr & CalculateSum(sendStr) & endStr
 
         retry = 1
@@ -234,7 +232,7 @@ Partial Public Class CX5
             End If
             If ret = 0 Then
                 If retStr.Length < 10 Then ret = -4
-                If retStr.Substring(0, 1) <> Chr(STX) Then ret = -4
+                If retStr.Substring(0, 1) <> STX Then ret = -4
                 If retStr.Substring(0, 8) <> sendStr.Substring(0, 8) Then ret = -4
             End If
 
@@ -246,7 +244,7 @@ Partial Public Class CX5
                 If retStr.Length - 1 < chkPos Then
                     ret = -3
                 Else
-                    If retStr.Substring(chkPos, 1) = Chr(NAK) Then
+                    If retStr.Substring(chkPos, 1) = NAK Then
                         ret = -3
                     End If
                     If retStr.Substring(chkPos, 1) = Chr(&H1A) Then ret = -5
@@ -280,10 +278,10 @@ Partial Public Class CX5
             Dim isNg As Integer
             If ret >= 0 Or ret = -1 Then isNg = 0 Else isNg = 1
             If (isNg And ret <> -3 And ret <> -4) Then
-                sendStr = Chr(STX) & cmdStr & remoteRS & mySlaveNo & acceptCode & cmd & "," & subcmd & "," & Chr(NAK) & Chr(ETX)
+                sendStr = STX & cmdStr & remoteRS & mySlaveNo & acceptCode & cmd & "," & subcmd & "," & NAK & ETX
                 sendStr = sendStr & CalculateSum(sendStr) & endStr
             Else
-                sendStr = Chr(STX) & cmdStr & remoteRS & mySlaveNo & acceptCode & cmdStr2 & Chr(ETX)
+                sendStr = STX & cmdStr & remoteRS & mySlaveNo & acceptCode & cmdStr2 & ETX
                 sendStr = sendStr & CalculateSum(sendStr) & endStr
             End If
             retry = retry + 1
@@ -304,7 +302,7 @@ Partial Public Class CX5
         acceptCode = "RQ,W,0000"
         Dim recvLen As Integer
 
-        cmdStr2 = Chr(STX) & cmdStr & remoteRS & mySlaveNo & acceptCode & cmd & "," & subcmd & "," & data & Chr(ETX)
+        cmdStr2 = STX & cmdStr & remoteRS & mySlaveNo & acceptCode & cmd & "," & subcmd & "," & data & ETX
         cmdStr2 = cmdStr2 & CalculateSum(cmdStr2) & endStr
 
         retry = 1
@@ -364,7 +362,7 @@ Partial Public Class CX5
                 End If
             End If
 
-            cmdStr2 = Chr(STX) & cmdStr & remoteRS & mySlaveNo & acceptCode & cmd & "," & subcmd & "," & data & Chr(ETX)
+            cmdStr2 = STX & cmdStr & remoteRS & mySlaveNo & acceptCode & cmd & "," & subcmd & "," & data & ETX
             cmdStr2 = cmdStr2 & CalculateSum(cmdStr2) & endStr
             retry = retry + 1
 
@@ -375,7 +373,7 @@ Partial Public Class CX5
         Dim dat As String
         Dim chksumCurrent As String
 
-        dat = cmdStr.Substring(0, InStr(cmdStr, Chr(ETX)))
+        dat = cmdStr.Substring(0, InStr(cmdStr, ETX))
         chksumCurrent = cmdStr.Substring(cmdStr.Length - 3, 2)
         If CalculateSum(dat) = chksumCurrent Then
             Return True

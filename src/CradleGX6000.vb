@@ -53,8 +53,8 @@ Partial Public Class CradleGX6000
 		' Frame is STX, an optional "0000RQ,W," prefix, "01", the two-digit slave, cmd, subcmd,
 		' data, ETX, the checksum, then endStr.
 		Dim sndCmd As String = _
-					ControlChars.Stx & _
-					sub_cmd & strCom & strSlave & cmd & "," & subcmd & "," & data & ControlChars.Etx
+					STX & _
+					sub_cmd & strCom & strSlave & cmd & "," & subcmd & "," & data & ETX
 		sndCmd = sndCmd & CalculateSum(sndCmd) & endStr
 		Dim looptime As Integer = 1
 		Dim errStr As String
@@ -94,7 +94,7 @@ Partial Public Class CradleGX6000
 				If retStr.Length < 10 Then
 					ret_status = -4
 				Else
-					If retStr.Substring(0, 1) <> ControlChars.Stx Then ret_status = -4
+					If retStr.Substring(0, 1) <> STX Then ret_status = -4
 					' The reply must echo the first 8 characters sent, which for master commands
 					' are STX, "01", slave, cmd and comma.
 					If retStr.Substring(0, 8) <> sndCmd.Substring(0, 8) Then ret_status = -4
@@ -106,8 +106,8 @@ Partial Public Class CradleGX6000
 			If (ret_status = 0) Then
 				' The character at index 10 flags the reply: NAK means rejected, SUB gives status
 				' -5.
-				If retStr.Substring(10, 1) = ControlChars.Nak Then ret_status = -3
-				If retStr.Substring(10, 1) = ControlChars.Sub Then ret_status = -5
+				If retStr.Substring(10, 1) = NAK Then ret_status = -3
+				If retStr.Substring(10, 1) = SUBS Then ret_status = -5
 			End If
 			If (looptime > 1) Or (ret_status <> 0) Then
 				g_MainForm.WriteLogList(2, "#" & CommPort & " [ " & cmd & " " & subcmd & " (" & looptime & ") -> " & ret_status & " ]")
@@ -125,13 +125,13 @@ Partial Public Class CradleGX6000
 				Return ret_status
 			ElseIf ((ret_status < 0) And (ret_status <> -1) And (ret_status <> -3) And (ret_status <> -4)) Then
 				sndCmd = _
-						ControlChars.Stx & _
-						sub_cmd & strCom & strSlave & cmd & "," & subcmd & "," & ControlChars.Nak & ControlChars.Etx
+						STX & _
+						sub_cmd & strCom & strSlave & cmd & "," & subcmd & "," & NAK & ETX
 				sndCmd = sndCmd & CalculateSum(sndCmd) & endStr
 			Else
 				sndCmd = _
-					ControlChars.Stx & _
-					sub_cmd & strCom & strSlave & cmd & "," & subcmd & "," & data & ControlChars.Etx
+					STX & _
+					sub_cmd & strCom & strSlave & cmd & "," & subcmd & "," & data & ETX
 				sndCmd = sndCmd & CalculateSum(sndCmd) & endStr
 
 			End If
@@ -170,8 +170,8 @@ Partial Public Class CradleGX6000
 			Next
 		End If
 		Dim sndCmd As String = _
-					ControlChars.Stx & _
-					sub_cmd & strCom & strSlave & cmd & "," & subcmd & "," & Data & ControlChars.Etx
+					STX & _
+					sub_cmd & strCom & strSlave & cmd & "," & subcmd & "," & Data & ETX
 		sndCmd = sndCmd & CalculateSum(sndCmd) & endStr
 		Dim looptime As Integer = 1
 		Dim errStr As String
@@ -205,8 +205,8 @@ Partial Public Class CradleGX6000
 				Return ret_status
 			Else
 				sndCmd = _
-					ControlChars.Stx & _
-					sub_cmd & strCom & strSlave & cmd & "," & subcmd & "," & Data & ControlChars.Etx
+					STX & _
+					sub_cmd & strCom & strSlave & cmd & "," & subcmd & "," & Data & ETX
 				sndCmd = sndCmd & CalculateSum(sndCmd) & endStr
 
 			End If
@@ -302,7 +302,7 @@ Partial Public Class CradleGX6000
 	''' checksum.
 	''' </summary>
 	Private Function ChechSum(ByVal cmdStr As String) As Boolean
-		Dim AskCalcStr As String = cmdStr.Substring(0, InStrRev(cmdStr, ControlChars.Etx))
+		Dim AskCalcStr As String = cmdStr.Substring(0, InStrRev(cmdStr, ETX))
 		Dim SumStr As String = cmdStr.Substring(cmdStr.Length - 3, 2)
 		If CalculateSum(AskCalcStr) = SumStr Then
 			Return True

@@ -198,81 +198,8 @@ Partial Public Class GX6000
 	End Sub
 	
 	Private Function CheckDuplicate(ByVal logOleDB As OleDbCon, ByVal typ As HeaderTypeEnums) As Long
-		
-		Dim Reader As OleDbDataReader
-		Dim FN As Integer
-		Dim TrendFilePath As String
-		
-		
-		mError = False
-		CheckDuplicate = 0
-		
-		
-		Dim strSQL As String = "Select SEQNO From Log_Head Where "
-		strSQL = strSQL & " SerialNo='" & g_ClsOther.ChkNullsQuotes(GasBase.SerialNo, 20) & "'"
-		strSQL = strSQL & " And UserID='" & g_ClsOther.ChkNullsQuotes(GasBase.UserID, 16) & "'"
-		strSQL = strSQL & " And StationID ='" & g_ClsOther.ChkNullsQuotes(GasBase.StationID, 16) & "'"
-		
-		Select Case typ
-			
-			Case HeaderTypeEnums.enumHeadBump
-			Case HeaderTypeEnums.enumHeadInterval
-				strSQL = strSQL & " And Dates=#" & Format(GasBase.Dates, LocaleDateFormat) & "#"
-				If GasBase.Sampling = 0 Then
-					strSQL = strSQL & " And Types=" & 1 & ";"
-				Else
-					strSQL = strSQL & " And Types=" & 9 & ";"
-				End If
-			Case HeaderTypeEnums.enumHeadInstant 'Instant Cal
-				strSQL = strSQL & " And Dates=#" & Format(GasBase.Dates, LocaleDateFormat) & "#"
-				strSQL = strSQL & " And Types=" & 2 & ";"
-			Case HeaderTypeEnums.enumHeadManual
-				strSQL = strSQL & " And Types=" & 3 & ";"
-			Case HeaderTypeEnums.enumHeadTwa 'TWA
-				strSQL = strSQL & " And Types=" & 10 & ";"
-			Case HeaderTypeEnums.enumHeadManual_Bump 'On Demand Bump
-			Case HeaderTypeEnums.enumHeadBump_Auto
-				strSQL = strSQL & " And Types=" & 5 & ";"
-			Case HeaderTypeEnums.enumHeadMultiGas 'On Demand Multible Gas
-				strSQL = strSQL & " And Types=" & 6 & ";"
-			Case HeaderTypeEnums.enumHeadCylinder 'Cylinder
-				strSQL = strSQL & " And Types=" & 7 & ";"
-			Case HeaderTypeEnums.enumHeadResposeTest 'Auto Reponse Test
-				strSQL = strSQL & " And Types=" & 14 & ";"
-			Case HeaderTypeEnums.enumHeadAlarmCount
-				strSQL = strSQL & " And Dates=#" & Format(GasBase.Dates, LocaleDateFormat) & "#"
-				strSQL = strSQL & " And Types=" & 11 & ";"
-			Case HeaderTypeEnums.enumHeadTWAData
-				strSQL = strSQL & " And Dates=#" & Format(GasBase.Dates, LocaleDateFormat) & "#"
-				strSQL = strSQL & " And Types=" & 16 & ";"
-			Case HeaderTypeEnums.enumHeadCRV_Data
-				strSQL = strSQL & " And Dates=#" & Format(GasBase.Dates, LocaleDateFormat) & "#"
-				strSQL = strSQL & " And Types=" & 13 & ";"
-			Case HeaderTypeEnums.enumHeadAlarm
-			Case HeaderTypeEnums.enumHeadEvent ' Event Data
-		End Select
-		
-		
-		Reader = logOleDB.SelectSql(strSQL)
-		If Reader.Read Then
-			CheckDuplicate = Reader.GetValue(0)
-		Else
-			CheckDuplicate = -1
-		End If
-		Reader.Close()
-		
-		If GasBase.Names <> "" Then
-			Try
-				TrendFilePath = g_ClsStringHandler.GetMainFileName(g_Setting.DataLocation) & "_Trend\" & ValideName(Trim(GasBase.SerialNo)) & "\" & g_ClsOther.SwitchRL(GasBase.FolderID) & "\" & ValideName(GasBase.Names) & ".Das"
-				FN = FreeFile
-				FileOpen(FN, TrendFilePath, OpenMode.Binary, OpenAccess.ReadWrite)
-				FileClose(FN)
-				mError = False
-			Catch ex As Exception
-				mError = True
-			End Try
-		End If
-		
+		' The look-up itself is shared with CX5 (BaseDevice.CheckDuplicateHead).
+		Return CheckDuplicateHead(logOleDB, typ, GasBase.SerialNo, GasBase.UserID, GasBase.StationID, GasBase.Dates, GasBase.Sampling, GasBase.Names, GasBase.FolderID, mError)
 	End Function
 	
 	Private Function AlarmTrendFileRead(ByVal id As Integer, ByVal logOleDB As OleDbCon, ByVal fpath As String) As Integer

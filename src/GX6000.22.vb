@@ -107,21 +107,6 @@ Partial Public Class GX6000
         '4.0e以降 add end
     End Structure
 
-    Private Structure GasIntervalEventType
-        Dim SeqNo As Long                   'int64 SeqNo
-
-        Dim Dates As Date                   'double Date
-        Dim Gas1Event As Integer            'int8 Gas1Event
-        Dim Gas2Event As Integer            'int8 Gas2Event
-        Dim Gas3Event As Integer            'int8 Gas3Event
-        Dim Gas4Event As Integer            'int8 Gas4Event
-        Dim Gas5Event As Integer            'int8 Gas5Event
-        Dim Gas6Event As Integer            'int8 Gas6Event
-
-        Dim BaseDate As Date                'double BaseDate
-        Dim CommonData As String
-    End Structure
-
     Private Structure SnapValuesType
         Dim SeqNo As Long                   'int64 SeqNo
         Dim Values As Single                'float

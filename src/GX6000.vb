@@ -24,7 +24,6 @@ Partial Public Class GX6000
     Private tmpGasBase As GasIntervalBaseInfoType
     Private GasLists(5) As GasIntervalListDataType
     Private tmpGasLists(5) As GasIntervalListDataType
-    Private GasEvents(2048) As GasIntervalEventType
     Private TimeCount(5) As Long
     Private cntEvent As Integer
     Private curDate As Date
@@ -32,7 +31,6 @@ Partial Public Class GX6000
 
     '+++++++++++ イベント対応 ++++++++++++++++++++++++++++
     Private mUnitEventCount As Long  'ユニットの総ﾚｺｰﾄﾞ数
-    Private mEventCount As Long      'GX-6000の総ﾚｺｰﾄﾞ数
 
     Private GasDatas(1024) As GasAlarmValuesType
     Private mDataCount As Long

@@ -20,7 +20,7 @@ Partial Public Class GX6000
                            ByVal newID As Long, _
                            ByVal logOleDB As General.OleDbCon, _
                            ByVal GetTime As DateTime)
-        Dim oleRead As OleDb.OleDbDataReader
+        Dim oleRead As System.Data.Common.DbDataReader
         Dim sTempNote As String = "" '2004/01/15 追加
         Dim sTempOp As String = ""   '2004/07/20 追加
         Dim strSQL As String = ""

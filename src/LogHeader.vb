@@ -820,7 +820,7 @@ Public Class LogHeader
     Private Function CertificateSet() As Boolean
         Dim FirstOne As Boolean
         Dim OrgNumber As Integer
-        Dim drSET As OleDbDataReader
+        Dim drSET As System.Data.Common.DbDataReader
         Dim sqlGS As General.OleDbCon
         Dim sqlSTR As String
         Dim sp As Integer

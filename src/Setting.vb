@@ -273,7 +273,7 @@ Public Class Setting
             strSQL = "SELECT MR.OBJECT, MR.ADMIN"
             strSQL &= " FROM M_RIGHTUSE AS MR"
 
-            Dim dataReader As OleDb.OleDbDataReader = objOleDb.SelectSql(strSQL)
+            Dim dataReader As System.Data.Common.DbDataReader = objOleDb.SelectSql(strSQL)
             While (dataReader.Read())
                 Select Case CStr(dataReader.GetValue(0))
                     Case "Password"

@@ -293,7 +293,7 @@ Partial Public Class frmBRAVANIAConfig
 
     End Sub
 
-    Private Sub frmBRAVANIAConfig_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub frmBRAVANIAConfig_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         'OperationLog消去確認フラグの設定
         g_ConfirmExist = True
 
@@ -302,7 +302,7 @@ Partial Public Class frmBRAVANIAConfig
     '--------------------------------------------------------
     'ネットワーク設定のチェック
     '--------------------------------------------------------
-    Private Sub txtIP_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txtIP_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtIP.KeyPress, txtSubnet.KeyPress, txtDGateway.KeyPress
         ' Only digits, dots and backspace are let through. Any other key is replaced by a null
         ' character so it is not typed.
         If (e.KeyChar = vbBack) OrElse (e.KeyChar >= "0" And e.KeyChar <= "9") Then
@@ -313,7 +313,7 @@ Partial Public Class frmBRAVANIAConfig
 
     End Sub
 
-    Private Sub txtIP_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txtIP_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtIP.Validating, txtSubnet.Validating, txtDGateway.Validating
         Dim wstrArr As Array
 
         Dim index As Integer
@@ -338,7 +338,7 @@ Partial Public Class frmBRAVANIAConfig
 
     End Sub
 
-    Private Sub txtIP_Validated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtIP_Validated(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtIP.Validated, txtSubnet.Validated, txtDGateway.Validated
         Dim wstrArr As Array
 
         wstrArr = Split(sender.text, ".")
@@ -365,14 +365,14 @@ Partial Public Class frmBRAVANIAConfig
         m_IsModify = True
     End Sub
 
-    Private Sub cmbAutomatic_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub cmbAutomatic_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbAutomatic.SelectedIndexChanged
         If m_DoNotExec Then
             Exit Sub
         End If
         m_IsModify = True
     End Sub
 
-    Private Sub btnMail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnMail_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMail.Click
         Dim stRslt As System.Windows.Forms.DialogResult
         ' The mail form is filled before it is shown. Its edits are copied back only when it
         ' closes with OK.
@@ -388,7 +388,7 @@ Partial Public Class frmBRAVANIAConfig
     End Sub
 
 
-    Private Sub chkManualCal_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub chkManualCal_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkManualCal.CheckedChanged
         If chkManualCal.Checked Then
             chkBump2cal.Enabled = True
         Else

@@ -65,7 +65,7 @@ Partial Public Class frmCylinder
         Dim blnExist As Boolean
         Dim strWhere As String
         Dim dbObj As OleDbCon = Nothing
-        Dim pDbReader As OleDbDataReader
+        Dim pDbReader As System.Data.Common.DbDataReader
 
         ' The selection is read before the list is cleared, so the same cylinder can be selected
         ' again after the reload.
@@ -416,6 +416,49 @@ Partial Public Class frmCylinder
         Me.Owner.RemoveOwnedForm(Me)
         Me.Dispose()
     End Sub
+
+    ''' <summary>
+    ''' Writes the cylinder on/off and actual-gas flags of T_CYLINDER to the first cradle, the
+    ''' reverse of RecoverBRAVANIA. A failed write is logged and the rest still run; the last
+    ''' nonzero code is returned.
+    ''' </summary>
+    Private Function UpdateBRAVANIA() As Integer
+        Dim dbObj As OleDbCon = Nothing
+        Dim pDbReader As System.Data.Common.DbDataReader
+        Dim intNo As Integer
+        Dim intRet As Integer
+        Dim intResult As Integer = 0
+
+        Try
+            dbObj = New OleDbCon(g_SysDataLocation, "YOUR_DB_PASSWORD", 1000, 10)
+
+            pDbReader = dbObj.SelectSql("SELECT CYLINDERNO, ACTIVE, ACTUALGAS FROM T_CYLINDER ORDER BY CYLINDERNO")
+            Do Until pDbReader.Read = False
+                intNo = CInt(pDbReader.GetValue(0))
+                ' The cradle has inlets 1 to 6 only.
+                If intNo >= 1 And intNo <= 6 Then
+                    intRet = g_Cradles(0).InletOnOffWrite(CBool(IIf(IsDBNull(pDbReader.GetValue(1)), False, pDbReader.GetValue(1))), intNo)
+                    If intRet = 0 AndAlso g_Cradles(0).ActualGasOnOffFunc = True Then
+                        intRet = g_Cradles(0).ActualGasOnOffWrite(CBool(IIf(IsDBNull(pDbReader.GetValue(2)), False, pDbReader.GetValue(2))), intNo)
+                    End If
+                    If intRet <> 0 Then
+                        intResult = intRet
+                        g_MainForm.WriteLogList(1, g_ClsStringHandler.FormatMessage( _
+                                g_ClsAppMessage.GetMessage("Message573"), "1", "", ""))
+                    End If
+                End If
+            Loop
+            pDbReader.Close()
+
+        Catch ex As Exception
+            g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+            intResult = -9
+        Finally
+            If dbObj IsNot Nothing Then dbObj.Disconnect()
+        End Try
+
+        Return intResult
+    End Function
 
     Private Function RecoverBRAVANIA() As Integer
         Dim strMsg As String

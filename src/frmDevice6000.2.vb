@@ -24,7 +24,7 @@ Partial Public Class frmDevice6000
         End Get
     End Property
 
-    Private Sub frmInstrumentSummary_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmInstrumentSummary_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' False while load fills the controls, and True only once every step below has run.
         m_DoneFormLoad = False
 
@@ -69,7 +69,7 @@ Partial Public Class frmDevice6000
         m_DoneFormLoad = True
     End Sub
 
-    Private Sub frmDevice_Closing(ByVal sender As Object, ByVal e As CancelEventArgs)
+    Private Sub frmDevice_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles MyBase.Closing
         Dim sMsg As String
         Dim vbret As DialogResult
 
@@ -86,7 +86,7 @@ Partial Public Class frmDevice6000
 
     Private Sub initTableData()
         Dim strSql As String
-        Dim dr As OleDb.OleDbDataReader
+        Dim dr As System.Data.Common.DbDataReader
         Dim Con As General.OleDbCon = Nothing
         Dim sMsg As String
         Dim sName As String
@@ -139,7 +139,7 @@ Partial Public Class frmDevice6000
         End Try
     End Sub
     Private Sub initSensor()
-        Dim dr As OleDb.OleDbDataReader
+        Dim dr As System.Data.Common.DbDataReader
         Dim Con As General.OleDbCon = Nothing
         Dim strSql, sMsg As String
         Dim intIndex, intPortIndex As Integer

@@ -2166,4 +2166,70 @@ Partial Class frmDevice6000
         Me.PerformLayout()
 
     End Sub
+    ' Controls and container the designer code above creates.
+    Private components As System.ComponentModel.IContainer
+    Friend WithEvents txtHeaderUserID As System.Windows.Forms.TextBox
+    Friend WithEvents txtHeaderDateTime As System.Windows.Forms.TextBox
+    Friend WithEvents tabOption As System.Windows.Forms.TabControl
+    Friend WithEvents TabPage1 As System.Windows.Forms.TabPage
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents pnlOxyAlarm As System.Windows.Forms.Panel
+    Friend WithEvents Label21 As System.Windows.Forms.Label
+    Friend WithEvents pnlCheck As System.Windows.Forms.Panel
+    Friend WithEvents chkLunchBreak As System.Windows.Forms.CheckBox
+    Friend WithEvents chkIDDisp As System.Windows.Forms.CheckBox
+    Friend WithEvents TabPage2 As System.Windows.Forms.TabPage
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents txtRomNo As System.Windows.Forms.TextBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents txtCradleRomNo As System.Windows.Forms.TextBox
+    Friend WithEvents txtSUM As System.Windows.Forms.TextBox
+    Friend WithEvents txtCradleSUM As System.Windows.Forms.TextBox
+    Friend WithEvents txtHeaderSNO As System.Windows.Forms.TextBox
+    Friend WithEvents Label22 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents btnUserExport As System.Windows.Forms.Button
+    Friend WithEvents btnStationExport As System.Windows.Forms.Button
+    Friend WithEvents DataGridViewTextBoxColumn1 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents DataGridViewTextBoxColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents txtHeaderModel As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents txtHeaderStationID As System.Windows.Forms.TextBox
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents btnCancel As System.Windows.Forms.Button
+    Friend WithEvents txtHeaderLoadDate As System.Windows.Forms.TextBox
+    Friend WithEvents Label17 As System.Windows.Forms.Label
+    Friend WithEvents lblSpaceCount As System.Windows.Forms.Label
+
+    ''' <summary>
+    ''' Opens the form for the IDS row id. RefreshDevice builds its query from m_ID when the form loads.
+    ''' </summary>
+    Public Sub New(ByVal id As Integer)
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        m_ID = id
+    End Sub
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
 End Class

@@ -9,7 +9,7 @@ Partial Public Class frmDevice6000
     ''' </summary>
     Private Sub RefreshDevice()
 
-        Dim dr As OleDbDataReader
+        Dim dr As System.Data.Common.DbDataReader
 
         Dim db As General.OleDbCon = Nothing
 

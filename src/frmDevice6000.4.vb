@@ -122,7 +122,7 @@ Partial Public Class frmDevice6000
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub btnViewLogs_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnViewLogs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnViewLogs.Click
         Try
             Dim fmLog As frmLog
             Dim wOwnedForms As Form()
@@ -184,7 +184,7 @@ Partial Public Class frmDevice6000
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnOK_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Dim wConvert As New ConvertUnit
 
         ''① Check connection of device
@@ -436,7 +436,7 @@ Partial Public Class frmDevice6000
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub tmrSave_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub tmrSave_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles tmrSave.Tick
         Dim wMessage As String
         Dim wCommandResult As Integer
         Dim wResult As Boolean

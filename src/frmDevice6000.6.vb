@@ -53,11 +53,11 @@ Partial Public Class frmDevice6000
 
     End Function
 
-    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
-    Private Sub frmDevice_Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub frmDevice_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         ' Owner must be set when this runs, or this line throws.
         Me.Owner.RemoveOwnedForm(Me)
         Me.Dispose()
@@ -108,7 +108,7 @@ Partial Public Class frmDevice6000
     Private Sub CheckBoxModify_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkCSA.CheckedChanged, chkBumpFunction.CheckedChanged, chkPanic.CheckedChanged, chkBumpInitialGo.CheckedChanged, chkAutoZero.CheckedChanged, chkKeySound.CheckedChanged, chkInverse.CheckedChanged, chkInert.CheckedChanged, chkLeakCO.CheckedChanged, chkCalAfterBump.CheckedChanged, chkBumpRemainder.CheckedChanged, chkAlarmSilence.CheckedChanged, chkAlarmLatching.CheckedChanged, chkCalInitialGo.CheckedChanged, chkCalLimitDisp.CheckedChanged, chkDispSpace.CheckedChanged, chkDemanZero.CheckedChanged, chkBeep.CheckedChanged, chkPumpDisp.CheckedChanged, chkEnablePasswd.CheckedChanged, chkPeakBar.CheckedChanged, chkEnableMaintePasswd.CheckedChanged, chkPasswdProtection.CheckedChanged, chkMandown.CheckedChanged, chkLeakBuzzer.CheckedChanged, chkLogOverwirte.CheckedChanged, chkLogaClear.CheckedChanged, chkSensorLifeWarning.CheckedChanged, chkDESAuto.CheckedChanged
         m_IsModify = True
     End Sub
-    Private Sub nudSamInterval_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub nudSamInterval_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles nudSamInterval.ValueChanged
 
         ' Stepping lands on values outside the allowed set, and this maps each back onto it: 15
         ' goes to 10, 50 to 30, 40 or 170 to 60, 70 or 290 to 180, 190 or 590 to 300, and 310 to
@@ -270,10 +270,10 @@ Partial Public Class frmDevice6000
     Private Sub NumericUDModify_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles nudBacklight.ValueChanged, nudBhTime.ValueChanged, nudCalAfterBump.ValueChanged, nudBumpThreshold.ValueChanged, nudBumpInterval.ValueChanged, nudBumpTime.ValueChanged, nudContrast.ValueChanged, nudConfirmation.ValueChanged
         m_IsModify = True
     End Sub
-    Private Sub txtSerialNo_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtSerialNo_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSerialNo.GotFocus
         lblSpaceCountUpdate(sender, e)
     End Sub
-    Private Sub txtSerialNo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
+    Private Sub txtSerialNo_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles txtSerialNo.KeyPress
         Dim l_Key As Integer
 
         l_Key = Asc(e.KeyChar)
@@ -294,10 +294,27 @@ Partial Public Class frmDevice6000
             Beep()
         End If
     End Sub
-    Private Sub txtSerialNo_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub txtSerialNo_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtSerialNo.LostFocus
         lblSpaceCountClear(sender, e)
     End Sub
-    Private Sub TextBoxModify1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtInertAlarm.TextChanged, txtInertWarning.TextChanged, txtMaintePasswd.TextChanged, txtUserPasswd.TextChanged
+
+    ' The same leading-space counter as frmDeviceCX5, shown in lblSpaceCount.
+    Private Sub lblSpaceCountClear(ByVal sender As Object, ByVal e As System.EventArgs)
+        lblSpaceCount.Text = ""
+    End Sub
+
+    Private Sub lblSpaceCountUpdate(ByVal sender As Object, ByVal e As System.EventArgs)
+        If sender.text <> "" Then
+            If Trim(sender.text) <> "" Then
+                lblSpaceCount.Text = "(Left space " & CStr(InStr(sender.text, Trim(sender.text)) - 1) & ")"
+            Else
+                lblSpaceCount.Text = "(Left space " & CStr(Len(sender.text)) & ")"
+            End If
+        Else
+            lblSpaceCount.Text = "(Left space 0)"
+        End If
+    End Sub
+    Private Sub TextBoxModify1_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtInertAlarm.TextChanged, txtInertWarning.TextChanged, txtMaintePasswd.TextChanged, txtUserPasswd.TextChanged, txtSerialNo.TextChanged
         ' Only txtSerialNo updates the space counter, and every sender marks the settings as
         ' modified.
         If sender Is txtSerialNo Then
@@ -305,11 +322,11 @@ Partial Public Class frmDevice6000
         End If
         m_IsModify = True
     End Sub
-    Private Sub TextBoxModify2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TextBoxModify2_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtMemo.TextChanged, txtOperator.TextChanged
         ' Note and operator edits set their own flag, separate from device settings.
         m_IsModifyComment = True
     End Sub
-    Private Sub nudCalInterval_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub nudCalInterval_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles nudCalInterval.Validating
         Dim l_Message As String
 
         If g_ClsOther.IsAlphaNumeric(nudCalInterval.Text, 4) = False Then
@@ -326,7 +343,7 @@ Partial Public Class frmDevice6000
         End If
 
     End Sub
-    Private Sub nudSamInterval_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub nudSamInterval_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles nudSamInterval.Validating
         Dim l_Message As String
         Dim l_Value As Integer
 
@@ -362,7 +379,7 @@ Partial Public Class frmDevice6000
     End Sub
 
     Private Sub frm_KeyDown(ByVal sender As Object, _
-                ByVal e As System.Windows.Forms.KeyEventArgs)
+                ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
         Dim l_Value As Integer
         Dim l_Device As BaseDevice
@@ -413,7 +430,7 @@ Partial Public Class frmDevice6000
 
 
 
-    Private Sub btnStationExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnStationExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStationExport.Click
 
         Dim l_Aline As String
 
@@ -449,7 +466,7 @@ Partial Public Class frmDevice6000
 
     End Sub
 
-    Private Sub btnStationImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnStationImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStationImport.Click
 
         Dim l_Line As String
         Dim l_Array() As String
@@ -513,7 +530,7 @@ Partial Public Class frmDevice6000
 
     End Sub
 
-    Private Sub btnUserExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnUserExport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUserExport.Click
 
         Dim l_Aline As String
 
@@ -545,7 +562,7 @@ Partial Public Class frmDevice6000
 
     End Sub
 
-    Private Sub btnUserImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnUserImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnUserImport.Click
 
         Dim l_Line As String
         Dim l_Array() As String

@@ -445,7 +445,7 @@ Partial Public Class frmDevice6000
         m_IsModify = True
     End Sub
 
-    Private Sub frmDevice6000_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub frmDevice6000_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
         g_ConfirmExist = True
     End Sub
 

@@ -53,7 +53,7 @@ Partial Public Class frmDeviceCX5
     ''' </summary>
     Private Sub RefreshDevice()
 
-        Dim myDr As OleDb.OleDbDataReader = Nothing
+        Dim myDr As System.Data.Common.DbDataReader = Nothing
         Dim myOleDbCon As OleDbCon = Nothing
         Dim strSql As String
         Dim strWork1 As String
@@ -310,7 +310,7 @@ Partial Public Class frmDeviceCX5
     ''' Opens the log window for this detector, or reuses one already owned by the main form, so at
     ''' most one such window is opened from here.
     ''' </summary>
-    Private Sub btnViewLogs_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub btnViewLogs_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnViewLogs.Click
         Dim msg As String
         Dim frmWork As frmLog
         Dim frmListWork() As Form

@@ -22,7 +22,7 @@ Partial Public Class frmDeviceCX5
     ''' Checks the inputs and asks for confirmation. The device write itself is left to
     ''' tmrSave_Tick.
     ''' </summary>
-    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
 
         Dim msg As String
         Dim dgr As DialogResult
@@ -265,7 +265,7 @@ Partial Public Class frmDeviceCX5
     ''' Performs the device write started by btnOK_Click, then reports the result and closes the
     ''' dialog.
     ''' </summary>
-    Private Sub tmrSave_Tick(sender As System.Object, e As System.EventArgs)
+    Private Sub tmrSave_Tick(sender As System.Object, e As System.EventArgs) Handles tmrSave.Tick
 
         Dim msg As String
 

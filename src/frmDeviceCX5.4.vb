@@ -489,7 +489,7 @@ Partial Public Class frmDeviceCX5
 #End Region
 	
 #Region "CommandButton"
-	Private Sub btnCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub btnCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnCancel.Click
 		Close()
 	End Sub
 #End Region
@@ -497,7 +497,7 @@ Partial Public Class frmDeviceCX5
 	''' <summary>
 	''' Detaches the form from its owner and releases it once it has closed.
 	''' </summary>
-	Private Sub frmDevice_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs)
+	Private Sub frmDevice_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
 		Owner.RemoveOwnedForm(Me)
 		Dispose()
 	End Sub
@@ -548,7 +548,7 @@ Partial Public Class frmDeviceCX5
 	''' other value is left unchanged. Assigning sender.Value raises this event again, but none of
 	''' the target values is in the mapped list, so it stops after one extra call.
 	''' </summary>
-	Private Sub nudSamInterval_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+	Private Sub nudSamInterval_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles nudSamInterval.ValueChanged
 		
 		Dim interval As Integer = sender.Value
 		If interval = 10 Then
@@ -577,7 +577,7 @@ Partial Public Class frmDeviceCX5
 	''' Text that fails IsAlphaNumeric(…, 4) is reset to Minimum and validation is cancelled,
 	''' keeping focus. Any other text is clamped to the control's range.
 	''' </summary>
-	Private Sub nudBumpInterval_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+	Private Sub nudBumpInterval_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles nudBumpInterval.Validating
 		Dim Message As String
 		If (Not g_ClsOther.IsAlphaNumeric(nudBumpInterval.Text, 4)) Then
 			Message = g_ClsAppMessage.GetMessage("Message073")
@@ -597,7 +597,7 @@ Partial Public Class frmDeviceCX5
 	''' Rounds to 30, 45, 60 or 90 with inclusive cutoffs of 37, 52 and 75. For example, 40 becomes
 	''' 45 and 76 becomes 90.
 	''' </summary>
-	Private Sub nudBumpTime_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+	Private Sub nudBumpTime_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles nudBumpTime.Validating
 		Dim Message As String
 		If (Not g_ClsOther.IsAlphaNumeric(nudBumpTime.Text, 4)) Then
 			Message = g_ClsAppMessage.GetMessage("Message073")
@@ -625,7 +625,7 @@ Partial Public Class frmDeviceCX5
 	''' Rounds to the nearest multiple of 10 from 10 to 50, with halves going up. For example, 15
 	''' becomes 20, 44 becomes 40, and anything from 45 up becomes 50.
 	''' </summary>
-	Private Sub nudBumpThreshold_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+	Private Sub nudBumpThreshold_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles nudBumpThreshold.Validating
 		Dim Message As String
 		If (Not g_ClsOther.IsAlphaNumeric(nudBumpThreshold.Text, 4)) Then
 			Message = g_ClsAppMessage.GetMessage("Message073")
@@ -655,7 +655,7 @@ Partial Public Class frmDeviceCX5
 	''' Rounds to 60, 90 or 120 with cutoffs of 75 and 105. For example, 74 becomes 60 and 104
 	''' becomes 90.
 	''' </summary>
-	Private Sub nudCalAfterBump_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+	Private Sub nudCalAfterBump_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles nudCalAfterBump.Validating
 		Dim Message As String
 		If (Not g_ClsOther.IsAlphaNumeric(nudCalAfterBump.Text, 4)) Then
 			Message = g_ClsAppMessage.GetMessage("Message073")
@@ -691,7 +691,7 @@ Partial Public Class frmDeviceCX5
 	''' already full, and backspace (8) still gets through. Rejected keys become Chr(0) with Handled
 	''' set, so they are dropped and the control beeps.
 	''' </summary>
-	Private Sub txtSerialNo_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs)
+	Private Sub txtSerialNo_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles txtSerialNo.KeyPress
 		Dim KeyAscii As Integer = Asc(eventArgs.KeyChar)
 		
 		If g_ClsOther.CheckE2Chr(KeyAscii, False, False) = True Then

@@ -35,7 +35,7 @@ Partial Public Class frmDeviceCX5
     '   ユーザコントロールイベントプロシージャ群
     '**********************************************************************
 
-    Private Sub nudCalInterval_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub nudCalInterval_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles nudCalInterval.Validating
         Dim wMessage As String
 
         If g_ClsOther.IsAlphaNumeric(nudCalInterval.Text, 4) = False Then
@@ -53,7 +53,7 @@ Partial Public Class frmDeviceCX5
         End If
     End Sub
 
-    Private Sub nudSamInterval_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub nudSamInterval_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles nudSamInterval.Validating
         Dim wMessage As String
 
         If g_ClsOther.IsAlphaNumeric(Me.nudSamInterval.Text, 4) = False Then
@@ -92,7 +92,7 @@ Partial Public Class frmDeviceCX5
     ''' Ctrl+Shift shortcuts act on the device whose serial number is in the header box. If no
     ''' device matches, every key is ignored.
     ''' </summary>
-    Private Sub frm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub frm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Dim wDevice As BaseDevice
         wDevice = g_Cradles.DeviceBySerialNo(Me.txtHeaderSerialNo.Text)
         If wDevice Is Nothing Then Exit Sub
@@ -159,7 +159,7 @@ Partial Public Class frmDeviceCX5
     ''' The password must pass IsAlphaNumeric with 4 and be exactly four characters long. Either
     ''' failure shows a message and keeps focus.
     ''' </summary>
-    Private Sub txtUserPasswd_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub txtUserPasswd_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles txtUserPasswd.Validating, txtMaintenancePassword.Validating
         Dim wMessage As String
         If g_ClsOther.IsAlphaNumeric(sender.Text, 4) = False Then
             wMessage = g_ClsAppMessage.GetMessage("Message073")
@@ -219,7 +219,7 @@ Partial Public Class frmDeviceCX5
     '   ユーザコントロールイベントプロシージャ群
     '**********************************************************************
     Private Sub dgvSensor_Validating(ByVal sender As Object, _
-                                 ByVal e As CancelEventArgs)
+                                 ByVal e As CancelEventArgs) Handles dgvSensor.Validating
         ' Skips the check while this handler is writing cells itself. Otherwise those writes would
         ' start it again.
         If m_DoNotExec = True Then Exit Sub

@@ -199,7 +199,7 @@ Partial Public Class frmDeviceCX5
     ''' list, so the second pass changes nothing. If a target is ever added to the list, this
     ''' handler will call itself over and over.
     ''' </summary>
-    Private Sub nudBumpTime_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub nudBumpTime_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles nudBumpTime.ValueChanged
 
         Dim tVal As Integer = CInt(sender.Value)
         Select Case tVal

@@ -21,7 +21,7 @@ Partial Public Class frmDeviceCX5
 #End Region
 
 #Region "Form Event"
-    Private Sub frmInstrumentSummary_Load(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub frmInstrumentSummary_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         m_DoneFormLoad = False
         Cursor.Current = Cursors.WaitCursor
         ' The size at load time becomes the floor, so the window can grow but never shrink below
@@ -51,7 +51,7 @@ Partial Public Class frmDeviceCX5
         m_DoneFormLoad = True
     End Sub
 
-    Private Sub frmDevice_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub frmDevice_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' Either the settings or the comment being changed triggers the prompt. OK lets the form
         ' close and discard the changes, while Cancel keeps it open.
         If m_IsModify Or m_IsModifyComment Then
@@ -72,7 +72,7 @@ Partial Public Class frmDeviceCX5
 
 #Region "Sensor"
     Private Sub initSensor()
-        Dim drGas As OleDbDataReader = Nothing
+        Dim drGas As System.Data.Common.DbDataReader = Nothing
         Dim strSQL As String
         Dim intNOS As Integer = 3
         Dim MsgTemp As String

@@ -94,7 +94,7 @@ Public Class frmInletDeviceMap
     End Sub
 
     Private Sub initMap()
-        Dim oledbrd As Data.OleDb.OleDbDataReader = Nothing
+        Dim oledbrd As System.Data.Common.DbDataReader = Nothing
         Dim curr_no As Integer
         Dim i As Integer
         Dim sql As String

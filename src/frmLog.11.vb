@@ -11,8 +11,8 @@ Partial Public Class frmLog
         ' throws with no connection open.
         Dim strHistName As String = tvwHistory.SelectedNode.FullPath
 		
-        Dim objDataReader As System.Data.OleDb.OleDbDataReader
-        Dim objDataReaderLogDesc As System.Data.OleDb.OleDbDataReader
+        Dim objDataReader As System.Data.Common.DbDataReader
+        Dim objDataReaderLogDesc As System.Data.Common.DbDataReader
         Dim item As System.Windows.Forms.ListViewItem
 			
 		Dim intIdx As Short

@@ -36,7 +36,7 @@ Partial Public Class frmLog
   Private Sub prtCalLog(ByVal dateGroup As String)
     Dim ocn As OleDbCon = Nothing
     Dim sKeyPath As String = tvwHistory.SelectedNode.FullPath
-    Dim rsCalBackup As System.Data.OleDb.OleDbDataReader
+    Dim rsCalBackup As System.Data.Common.DbDataReader
     Dim nj As Short
     Dim lviCalTest As ListViewItem
     Dim k As Short
@@ -45,7 +45,7 @@ Partial Public Class frmLog
     Dim sTitleCh As String
     Dim StrFormat, sfmtLeft, sfmtRight As StringFormat
     Dim sTmp, sTmp1 As String
-    Dim rsLoData As System.Data.OleDb.OleDbDataReader
+    Dim rsLoData As System.Data.Common.DbDataReader
     Dim vTmp1 As Single
     Dim chk As Short
 

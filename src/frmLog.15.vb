@@ -19,7 +19,7 @@ Partial Public Class frmLog
         Dim l_ParentNode As TreeNode
         Dim l_ParentNode2 As TreeNode
         Dim sqlA As String
-        Dim rsTmp As OleDbDataReader
+        Dim rsTmp As System.Data.Common.DbDataReader
         Dim l_seqno As String
         Dim l_delimeter As String
         Dim cDelPath As String

@@ -43,7 +43,7 @@ Partial Public Class frmLog
     Dim bUserID As Boolean
     Dim sUserIDTxt As String
     Dim sSeqFrom As String
-    Dim dReader As System.Data.OleDb.OleDbDataReader
+    Dim dReader As System.Data.Common.DbDataReader
     Dim sValue As String
     Dim iNodeType As Short
     Dim iDel As Integer

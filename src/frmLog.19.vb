@@ -313,7 +313,7 @@ Partial Public Class frmLog
 
     '----- 年月選択時に詳細データを作成 -----
     Private Sub LoData(ByVal seqno As Integer, ByVal datType As Integer, _
-                    ByRef logOleDB As OleDbCon, ByRef datReader As System.Data.OleDb.OleDbDataReader)
+                    ByRef logOleDB As OleDbCon, ByRef datReader As System.Data.Common.DbDataReader)
 
         Try
             Try

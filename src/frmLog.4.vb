@@ -504,7 +504,7 @@ Partial Public Class frmLog
                 sSQL = sSQL & " DATE_GROUP, TYPE"
             End If
 
-            Dim oDR As OleDbDataReader = OleDbCon.SelectSql(sSQL)
+            Dim oDR As System.Data.Common.DbDataReader = OleDbCon.SelectSql(sSQL)
 
             tvwHistory.BeginUpdate()
             tvwHistory.Nodes.Clear()

@@ -24,7 +24,7 @@ Partial Public Class frmLog
 		Dim dteLogDate As Date
         Dim dteCurrentDate As Date
 		
-		Dim objRST As System.Data.OleDb.OleDbDataReader
+		Dim objRST As System.Data.Common.DbDataReader
 		
 		Dim tmpDate As Boolean
 		

@@ -15,7 +15,7 @@ Partial Public Class frmLog
     ''' <remarks></remarks>
     Private Function SimpleJudge(ByVal seqno As Integer, _
                                 ByVal datType As Integer) As Integer
-        Dim dr1 As OleDbDataReader
+        Dim dr1 As System.Data.Common.DbDataReader
         Dim sqlStr As String
         Dim cntPass As Integer
         Dim cntFail As Integer
@@ -158,7 +158,7 @@ Partial Public Class frmLog
                 sqlStr &= " VIBRATION"
                 sqlStr &= " FROM ALARM_CHECK"
                 sqlStr &= " WHERE SEQNO = " & seqno
-                Dim drAlarm As OleDbDataReader = dbConnect.SelectSql(sqlStr)
+                Dim drAlarm As System.Data.Common.DbDataReader = dbConnect.SelectSql(sqlStr)
                 drAlarm.Read()
                 ' A zero in any column means the check did not pass. If another column holds 1 the
                 ' result is 2, otherwise 0. For example LIGHT=1, BUZZER=0, VIBRATION=1 gives 2,

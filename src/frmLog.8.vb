@@ -69,7 +69,7 @@ Partial Public Class frmLog
 			strSql = strSql & " FROM USB"
 			strSql = strSql & " WHERE SEQNO = " & seqno
 			
-			Dim rsUSB As OleDb.OleDbDataReader = db.SelectSql(strSql)
+			Dim rsUSB As System.Data.Common.DbDataReader = db.SelectSql(strSql)
 			
 			rsUSB.Read()
 			Dim ExtraColumn As Short

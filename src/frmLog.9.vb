@@ -21,7 +21,7 @@ Partial Public Class frmLog
 		Dim objConDb As DockingPC2.General.OleDbCon
 		Dim Found As Boolean = False
 		Dim NodePath As String = Me.tvwHistory.SelectedNode.FullPath
-		Dim adoRcv As System.Data.OleDb.OleDbDataReader
+		Dim adoRcv As System.Data.Common.DbDataReader
 		Dim Destination As String
 		Dim twaMode As Integer
 		Dim sql As String

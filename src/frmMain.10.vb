@@ -364,8 +364,8 @@ Partial Public Class frmMain
             newSerial.PortName = pt
             newSerial.BaudRate = 921600
             newSerial.DataBits = 8
-            newSerial.Parity = Parity.Even
-            newSerial.StopBits = StopBits.One
+            newSerial.Parity = System.IO.Ports.Parity.Even
+            newSerial.StopBits = System.IO.Ports.StopBits.One
             ' The port gets about 1 s of open attempts before probing goes ahead anyway.
             Do
                 newSerial.SerialOpen()
@@ -417,7 +417,7 @@ Partial Public Class frmMain
                         CmdSend(newSerial, strline, retstr)
                         ' "BRAVANIA5" at 1-based position 14 records the slot as CX5 ("1"); any other
                         ' reply records it as GX6000 ("0").
-                        If Mid(retstr, 14, 4) = "BRAVANIA5" Then
+                        If Mid(retstr, 14, 9) = "BRAVANIA5" Then
                             strBRAVANIA = strBRAVANIA & "1"
                         Else
                             strBRAVANIA = strBRAVANIA & "0"

@@ -73,7 +73,7 @@ Partial Public Class frmMain
     ''' </summary>
     Public Function LeastCalDate(ByVal serialno As String) As Date
         Dim oc As OleDbCon = Nothing
-        Dim dr As OleDbDataReader
+        Dim dr As System.Data.Common.DbDataReader
         Try
             oc = New OleDbCon(g_Setting.DataLocation, "<DB_PASSWORD>", 1000, 10)
             Dim strModel As String = ""
@@ -148,7 +148,7 @@ Partial Public Class frmMain
     ''' </summary>
     Private Function LeastBumpDate(ByVal serialno As String) As Date
         Dim oc As OleDbCon = Nothing
-        Dim dr As OleDbDataReader
+        Dim dr As System.Data.Common.DbDataReader
         Try
             oc = New OleDbCon(g_Setting.DataLocation, "<DB_PASSWORD>", 1000, 10)
             Dim strModel As String = ""
@@ -633,9 +633,9 @@ Partial Public Class frmMain
 
     Private Sub SetPortSignal_(ByVal isOn As Boolean)
         If isOn Then
-            sigPort.Status = Signal.EnumSignal.GREEN
+            sigPort.d = Signal.EnumSignal.GREEN
         Else
-            sigPort.Status = Signal.EnumSignal.OFF
+            sigPort.d = Signal.EnumSignal.OFF
         End If
     End Sub
 

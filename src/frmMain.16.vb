@@ -19,7 +19,7 @@ Partial Public Class frmMain
 
 #Region "    Member function Public"
     Friend Sub checkExpiration()
-        Dim rs As OleDbDataReader
+        Dim rs As System.Data.Common.DbDataReader
         Dim msg As String
         Dim sqlstring As String
         Dim openC As General.OleDbCon = Nothing
@@ -133,6 +133,23 @@ Partial Public Class frmMain
         GETPARAMETER
         ALARMCHECK
         BRAVANIA_DOWNLOAD
+        DATAREADING
+        LOG
+        SETTING
+        CALIBRATIONPRINT
+        BUMPPRINT
+        ADJUSTMENT
+        ANALOG
+    End Enum
+
+    ' WriteLogList modes: 2 is a detail line, shown only with LogListMode 2
+    Public Enum LogType As Short
+        Result = 2
+    End Enum
+
+    ' CommandEnable types: 0 shows the command panel
+    Public Enum enumCommandMode As Short
+        FREE_MODE = 0
     End Enum
 
     Private Structure PrintAttr

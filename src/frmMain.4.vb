@@ -107,7 +107,7 @@ Partial Public Class frmMain
     ''' widens this to all serial numbers.
     ''' </summary>
     Private Sub clearJunk(ByVal sno As String)
-        Dim dr As OleDbDataReader
+        Dim dr As System.Data.Common.DbDataReader
         Dim con As OleDbCon = New OleDbCon(g_Setting.DataLocation, "<DB_PASSWORD>", 1000, 10)
         con.BeginTrans()
         Dim strSql As String

@@ -30,7 +30,7 @@ Partial Public Class frmMain
             Me.lvwDevice.BeginUpdate()
             Me.lvwDevice.Items.Clear()
             Dim db As OleDbCon = Nothing
-            Dim rs As OleDbDataReader
+            Dim rs As System.Data.Common.DbDataReader
             Dim strSQL As String
             Dim strWhere As String
             Dim AlarmPattern As String

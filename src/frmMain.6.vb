@@ -581,7 +581,7 @@ Partial Public Class frmMain
                         Exit Sub
                     End If
 
-                    Dim RSC As OleDbDataReader
+                    Dim RSC As System.Data.Common.DbDataReader
                     ' Doubling single quotes keeps the serial inside the SQL string literal, for
                     ' example O'1 becomes 'O''1'.
                     SQL = "SELECT DISTINCT ID FROM IDS WHERE SERIALNO = '" + TempSerialNo.Replace("'", "''") + "'"

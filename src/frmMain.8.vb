@@ -413,7 +413,7 @@ Partial Public Class frmMain
                                                 ' matched to row 2, row 2 reads "01". Only the first
                                                 ' row with a value in that gas column is used, and
                                                 ' its Application count goes up by one.
-                                                Device.Item(h) = Mid(Device.Item(h), 1, i) & "1"
+                                                Device.CylinderGasMap(h) = Mid(Device.CylinderGasMap(h), 1, i) & "1"
                                                 Exit For
                                             End If
                                         Next
@@ -422,7 +422,7 @@ Partial Public Class frmMain
                                 Next
                                 Dim tmp1 As Boolean = False
                                 For h = 0 To dtbSolenoidAndGas.Rows.Count - 1
-                                    If Mid(Device.Item(h), i + 1, 1) = "1" Then
+                                    If Mid(Device.CylinderGasMap(h), i + 1, 1) = "1" Then
                                         tmp1 = True
                                     End If
                                 Next
@@ -433,7 +433,7 @@ Partial Public Class frmMain
                         Next
                         mdlCalibrationStation.g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, "SerialNo=" + Device.SerialNo)
                         For h = 0 To dtbSolenoidAndGas.Rows.Count - 1
-                            mdlCalibrationStation.g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, "GASMAP=" + CStr(Device.Item(h)))
+                            mdlCalibrationStation.g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, "GASMAP=" + CStr(Device.CylinderGasMap(h)))
                         Next
                     End If
                 End If

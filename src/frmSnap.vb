@@ -1336,7 +1336,7 @@ Public Class frmSnap
 
             sql_get = sql_get & " WHERE SEQNO = " & m_LogID
 
-            Dim dataReader1 As System.Data.OleDb.OleDbDataReader
+            Dim dataReader1 As System.Data.Common.DbDataReader
 
             dataReader1 = conn_.SelectSql(sql_get)
 
@@ -1529,7 +1529,7 @@ Public Class frmSnap
             ' per record.
             sql_get = sql_get & " ORDER BY GASNO"
 
-            Dim dataReader1 As System.Data.OleDb.OleDbDataReader
+            Dim dataReader1 As System.Data.Common.DbDataReader
             Dim index As Short
 
             dataReader1 = conn_.SelectSql(sql_get)
@@ -1775,7 +1775,7 @@ Public Class frmSnap
 
             sql_get = sql_get & " ORDER BY GASNO"
 
-            Dim dataReader1 As System.Data.OleDb.OleDbDataReader
+            Dim dataReader1 As System.Data.Common.DbDataReader
             Dim index As Short
             Dim cnt2 As Integer
 

@@ -62,7 +62,7 @@ Handles MyBase.Load
         Dim utDevice As BaseDevice
         Dim utResult43 As BaseCommunication.StructureCommandResponse43
         Dim Serial As String
-        Dim utReader As OleDb.OleDbDataReader
+        Dim utReader As System.Data.Common.DbDataReader
 
         Try
             ' A new connection is opened on every call and always closed in Finally.

@@ -274,7 +274,7 @@ Partial Public Class frmTrend
         Dim cnDAT As General.OleDbCon = Nothing
         Dim cnACCDB As General.OleDbCon = Nothing
 
-        Dim drOut As OleDb.OleDbDataReader
+        Dim drOut As System.Data.Common.DbDataReader
 
         Try
             idx = 1
@@ -534,7 +534,7 @@ Partial Public Class frmTrend
                                     ' -182 triggers one INTERVAL_EVENT query per cell, using the
                                     ' sample's SEQNO unquoted.
                                     If Data = -182 Then
-                                        Dim DR As OleDb.OleDbDataReader
+                                        Dim DR As System.Data.Common.DbDataReader
 
                                         SQL = "SELECT COMMONDATA FROM INTERVAL_EVENT"
                                         SQL = SQL & " WHERE SEQNO = " & Me.m_Graph.DataSEQNO(IDX)

@@ -53,7 +53,7 @@ Partial Public Class frmTrend
         Dim cursorGasValueInt As Integer
         Dim db As General.OleDbCon
         Dim sql As String
-        Dim reader As OleDbDataReader
+        Dim reader As System.Data.Common.DbDataReader
         Dim comment As String
 
         ' Black when printing, grey on screen.

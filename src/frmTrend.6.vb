@@ -402,6 +402,4 @@ Partial Public Class frmTrend
   
 #End Region
 
-    <System.Runtime.InteropServices.DllImport("gdi32.dll")> Private Shared Function Rectangle(ByVal hdc As IntPtr, ByVal ulCornerX As Integer, ByVal ulCornerY As Integer, ByVal lrCornerX As Integer, ByVal lrCornerY As Integer) As Boolean
-    End Function
 End Class

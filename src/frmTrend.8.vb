@@ -32,7 +32,7 @@ Partial Public Class frmTrend
     Dim itemp As Integer = 0
     old = 0
     Dim msgOle As General.OleDbCon = Nothing
-    Dim reader As OleDbDataReader
+    Dim reader As System.Data.Common.DbDataReader
     Dim icounter As Integer
     Dim iNum As Integer
     Dim bIsSameTime As Boolean = False
@@ -369,7 +369,7 @@ Partial Public Class frmTrend
   End Function
 #End Region
 #Region "rdoCATGraph_CheckedChanged/rdoIRGraph_CheckedChanged"
-  Private Sub rdoCATGraph_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+  Private Sub rdoCATGraph_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rdoCATGraph0.CheckedChanged, rdoCATGraph1.CheckedChanged, rdoCATGraph2.CheckedChanged
     Dim path, sn As String
     sn = Me.lhdHeader.txtSerialNo.Text
     ' m_DoNotExec lets other code change the radio buttons without triggering a reload.

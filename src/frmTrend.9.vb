@@ -16,7 +16,7 @@ Partial Public Class frmTrend
     ''' </summary>
     Private Sub mnuHeaderSetup()
         Dim cn As OleDbCon = Nothing
-        Dim rs As System.Data.OleDb.OleDbDataReader
+        Dim rs As System.Data.Common.DbDataReader
         Dim sql As String
         Dim i As Integer
         Dim j As Int16

@@ -191,5 +191,5 @@ Partial Public Class frmTrend
 	Friend WithEvents MenuItem7 As System.Windows.Forms.MenuItem
 	Friend WithEvents MenuItem8 As System.Windows.Forms.MenuItem
 	Friend WithEvents MenuItem9 As System.Windows.Forms.MenuItem
-	Friend WithEvents lhdHeader As DockingPC2.General.LogHeader
+	Friend WithEvents lhdHeader As DockingPC2.LogHeader
 End Class

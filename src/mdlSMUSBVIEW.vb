@@ -11,14 +11,14 @@ Public Module mdlSMUSBVIEW
     Friend g_tmpSno As String
 
     'RS232C用定数
-    Friend Const STX As Char = ControlChars.Stx                                             'コントロールコード
-    Friend Const ETX As Char = ControlChars.Etx                                             'コントロールコード
-    Friend Const ETB As Char = ControlChars.Etb                                             'コントロールコード
-    Friend Const EOT As Char = ControlChars.Eot                                             'コントロールコード
-    Friend Const ACK As Char = ControlChars.Ack                                             'ACK確認コード
-    Friend Const NAK As Char = ControlChars.Nak                                             'NAK確認コード
+    Friend Const STX As Char = ChrW(&H2)                                                   'コントロールコード
+    Friend Const ETX As Char = ChrW(&H3)                                                   'コントロールコード
+    Friend Const ETB As Char = ChrW(&H17)                                                  'コントロールコード
+    Friend Const EOT As Char = ChrW(&H4)                                                   'コントロールコード
+    Friend Const ACK As Char = ChrW(&H6)                                                   'ACK確認コード
+    Friend Const NAK As Char = ChrW(&H15)                                                  'NAK確認コード
     Friend Const CR As Char = ControlChars.Cr                                               '改行コード
-    Friend Const SUBS As Char = ControlChars.Sub                                            'CTRL-Z
+    Friend Const SUBS As Char = ChrW(&H1A)                                                 'CTRL-Z
     ''' <summary>
     ''' PingBRAVANIA replaces PingSuccess with NotBravania or IsBravania before returning, so callers only see
     ''' PingSuccess through PingBravaniaMsg.
