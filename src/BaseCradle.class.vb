@@ -585,7 +585,7 @@ Public MustInherit Class BaseCradle
 
     ''' <summary>
     ''' Reads the master controller (Y0,R). Payload: global status (2 hex), then one pair of fields
-    ''' per slot: local status and sub status (2 hex each, "LLSS"), and the serial number of the
+    ''' per slot: local status and sub status (hex, "LLSS"), and the serial number of the
     ''' docked detector ("********************" when the slot is empty). The pair count is the
     ''' slave count, as in the probe of frmMain.
     ''' </summary>
@@ -605,8 +605,11 @@ Public MustInherit Class BaseCradle
             ReDim mc.Status.SerialNo(n)
             For i As Integer = 0 To n
                 If i < cnt Then
-                    mc.Status.LocalStatus(i) = fld(1 + i * 2).Substring(0, 2)
-                    mc.Status.SubStatus(i) = fld(1 + i * 2).Substring(2, 2)
+                    ' The sub status is the last two digits; the local status is the rest (three
+                    ' digits when it carries the priority offset).
+                    Dim sts As String = fld(1 + i * 2)
+                    mc.Status.LocalStatus(i) = sts.Substring(0, sts.Length - 2)
+                    mc.Status.SubStatus(i) = sts.Substring(sts.Length - 2, 2)
                     mc.Status.SerialNo(i) = fld(2 + i * 2)
                 Else
                     mc.Status.LocalStatus(i) = ""
@@ -732,9 +735,12 @@ Public MustInherit Class BaseCradle
         End Try
     End Sub
 
-    ''' <summary>Folds a station status code to the operation it belongs to.</summary>
+    ''' <summary>
+    ''' Folds a station status code to the operation it belongs to; the priority offset above the
+    ''' 8-bit code is ignored.
+    ''' </summary>
     Friend Function SimpleLocalStatus(ByVal status As Integer) As EnumBRAVANIASimpleStatus
-        Select Case status
+        Select Case status And &HFF
             Case &H30
                 Return EnumBRAVANIASimpleStatus.BumpStandby
             Case &H40

@@ -1535,6 +1535,43 @@ Public MustInherit Class BaseDevice
 		
 	End Function
 
+    ''' <summary>
+    ''' Writes the event rows of the interval (GasEvents up to mEventCount) under the LOG_HEAD row
+    ''' m_LogHeadSeq.
+    ''' </summary>
+	Protected Sub InsertIntervalEvents(ByVal logOleDB As General.OleDbCon, ByVal m_LogHeadSeq As Long)
+		Dim i As Integer
+		Dim mEventSeq As Long
+		Dim strSQL, mySQL As String
+		Dim varRst As Object
+
+		mySQL = "SELECT MAX(SEQNO)+1"
+		mySQL = mySQL & " FROM INTERVAL_EVENT"
+		varRst = logOleDB.SelectSqlScalar(mySQL)
+		If varRst Is System.DBNull.Value Then
+			mEventSeq = 1
+		Else
+			mEventSeq = varRst
+		End If
+		
+		For i = 0 To mEventCount - 1
+			strSQL = "Insert Into Interval_Event(SeqNo,RelNo,Datetimes,BaseDate,"
+			strSQL = strSQL & "Gas1Event,Gas2Event,Gas3Event,Gas4Event,Gas5Event,Gas6Event,COMMONDATA) Values ("
+			strSQL = strSQL & mEventSeq & "," & m_LogHeadSeq & ","
+			strSQL = strSQL & "#" & Format(GasEvents(i).Dates, LocaleDateFormat) & "#,"
+			strSQL = strSQL & "#" & Format(GasEvents(i).BaseDate, LocaleDateFormat) & "#,"
+			strSQL = strSQL & GasEvents(i).Gas1Event & ","
+			strSQL = strSQL & GasEvents(i).Gas2Event & ","
+			strSQL = strSQL & GasEvents(i).Gas3Event & ","
+			strSQL = strSQL & GasEvents(i).Gas4Event & ","
+			strSQL = strSQL & GasEvents(i).Gas5Event & ","
+			strSQL = strSQL & GasEvents(i).Gas6Event & ","
+			strSQL = strSQL & "'" & Replace(GasEvents(i).CommonData, "'", "''") & "');"
+			logOleDB.ExecuteSql(strSQL)
+			mEventSeq = mEventSeq + 1
+		Next 
+	End Sub
+
 #End Region
 
 #Region "=== FILE ==="

@@ -11,9 +11,6 @@ End Module
 Partial Public Class CradleGX6000
     Inherits BaseCradle
 
-    ' The fast transfer reads the log images in larger blocks (E0 command).
-    Private Const DOWNLOAD_BLOCK_FAST As Integer = &H8000
-
 #Region "Fast download"
     ''' <summary>True while a download started with StartDownloadFast is running.</summary>
     Public ReadOnly Property isStartDownloadFast() As Boolean
@@ -51,7 +48,7 @@ Partial Public Class CradleGX6000
     ''' E0. Returns 0, -8 when the download was cancelled, or the first error.
     ''' </summary>
     Friend Function GetDownloadDataFast(ByVal fileNames() As String) As Integer
-        Return ReadLogImages("E0", fileNames, DOWNLOAD_BLOCK_FAST)
+        Return ReadLogImages("E0", fileNames, DOWNLOAD_BLOCK)
     End Function
 
     ''' <summary>

@@ -162,32 +162,8 @@ Partial Public Class GX6000
 			End With
 			logOleDB.ExecuteSql(strSQL)
 			
-			'Inserting Event
-			mySQL = "SELECT MAX(SEQNO)+1"
-			mySQL = mySQL & " FROM INTERVAL_EVENT"
-			varRst = logOleDB.SelectSqlScalar(mySQL)
-			If varRst Is System.DBNull.Value Then
-				mEventSeq = 1
-			Else
-				mEventSeq = varRst
-			End If
-			
-			For i = 0 To mEventCount - 1
-				strSQL = "Insert Into Interval_Event(SeqNo,RelNo,Datetimes,BaseDate,"
-				strSQL = strSQL & "Gas1Event,Gas2Event,Gas3Event,Gas4Event,Gas5Event,Gas6Event,COMMONDATA) Values ("
-				strSQL = strSQL & mEventSeq & "," & m_LogHeadSeq & ","
-				strSQL = strSQL & "#" & Format(GasEvents(i).Dates, LocaleDateFormat) & "#,"
-				strSQL = strSQL & "#" & Format(GasEvents(i).BaseDate, LocaleDateFormat) & "#,"
-				strSQL = strSQL & GasEvents(i).Gas1Event & ","
-				strSQL = strSQL & GasEvents(i).Gas2Event & ","
-				strSQL = strSQL & GasEvents(i).Gas3Event & ","
-				strSQL = strSQL & GasEvents(i).Gas4Event & ","
-				strSQL = strSQL & GasEvents(i).Gas5Event & ","
-				strSQL = strSQL & GasEvents(i).Gas6Event & ","
-				strSQL = strSQL & "'" & Replace(GasEvents(i).CommonData, "'", "''") & "');"
-				logOleDB.ExecuteSql(strSQL)
-				mEventSeq = mEventSeq + 1
-			Next 
+			'Inserting Event (shared with CX5)
+			InsertIntervalEvents(logOleDB, m_LogHeadSeq)
 		End If
 		
 		If Not mError Then
