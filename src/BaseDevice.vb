@@ -1566,7 +1566,7 @@ Public MustInherit Class BaseDevice
 			strSQL = strSQL & GasEvents(i).Gas4Event & ","
 			strSQL = strSQL & GasEvents(i).Gas5Event & ","
 			strSQL = strSQL & GasEvents(i).Gas6Event & ","
-			strSQL = strSQL & "'" & Replace(GasEvents(i).CommonData, "'", "''") & "');"
+			strSQL = strSQL & "'" & Strings.Replace(GasEvents(i).CommonData, "'", "''") & "');"
 			logOleDB.ExecuteSql(strSQL)
 			mEventSeq = mEventSeq + 1
 		Next 

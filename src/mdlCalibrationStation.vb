@@ -53,34 +53,34 @@ Public Module mdlCalibrationStation
 
 #Region "Types"
 	''' <summary>
-	''' Which kind of log header CheckDuplicate looks for (LOG_HEAD.Types is chosen from it).
+	''' Which kind of log header CheckDuplicate looks for: the LOG_HEAD.Types number it stands for.
 	''' </summary>
 	Public Enum HeaderTypeEnums
-		enumHeadAlarm
-		enumHeadAlarmCheck
-		enumHeadAlarmCount
-		enumHeadAlarmEvent
-		enumHeadBenzene
-		enumHeadBump
-		enumHeadBumpTest
-		enumHeadBump_Auto
-		enumHeadCRV_Data
-		enumHeadCylinder
-		enumHeadEvent
-		enumHeadHistory
-		enumHeadInstant
-		enumHeadInterval
-		enumHeadLeakSnapShot
-		enumHeadManual
-		enumHeadManual_Bump
-		enumHeadMultiGas
-		enumHeadPower
-		enumHeadResposeTest
-		enumHeadSetting
-		enumHeadSnapShot
-		enumHeadTWAData
-		enumHeadTrouble
-		enumHeadTwa
+		enumHeadAlarm = 2
+		enumHeadAlarmCheck = 15
+		enumHeadAlarmCount = 11
+		enumHeadAlarmEvent = 5
+		enumHeadBenzene = 16
+		enumHeadBump = 101
+		enumHeadBumpTest = 10
+		enumHeadBump_Auto = 5
+		enumHeadCRV_Data = 13
+		enumHeadCylinder = 7
+		enumHeadEvent = 103
+		enumHeadHistory = 3
+		enumHeadInstant = 2
+		enumHeadInterval = 1
+		enumHeadLeakSnapShot = 13
+		enumHeadManual = 3
+		enumHeadManual_Bump = 102
+		enumHeadMultiGas = 6
+		enumHeadPower = 7
+		enumHeadResposeTest = 14
+		enumHeadSetting = 14
+		enumHeadSnapShot = 11
+		enumHeadTWAData = 16
+		enumHeadTrouble = 6
+		enumHeadTwa = 10
 	End Enum
 
 	''' <summary>
