@@ -49,12 +49,13 @@ Namespace Jet
             If Not File.Exists(m_DataSource) Then
                 Throw New FileNotFoundException("Could not find file '" & m_DataSource & "'.", m_DataSource)
             End If
-            Dim c As New SqliteConnection("Data Source=" & m_DataSource & ";Version=3;")
+            ' Write-ahead logging lets readers go on while another connection writes, as Jet's page
+            ' locks do; it is named here because the connection would otherwise switch it off.
+            Dim c As New SqliteConnection("Data Source=" & m_DataSource & ";Version=3;Journal Mode=WAL;Default Timeout=" & CStr(Math.Max(1, m_BusyTimeout \ 1000)) & ";")
             Try
                 c.Open()
                 m_Conn = c
                 RunRaw("PRAGMA busy_timeout = " & CStr(m_BusyTimeout))
-                RunRaw("PRAGMA journal_mode = WAL")
             Catch
                 m_Conn = Nothing
                 c.Dispose()
