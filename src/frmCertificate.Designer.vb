@@ -706,7 +706,7 @@ Partial Class frmCertificate
         '
         'btnOK
         '
-        Me.btnOK.Location = New System.Drawing.Point(571, 741)
+        Me.btnOK.Location = New System.Drawing.Point(571, 697)
         Me.btnOK.Name = "btnOK"
         Me.btnOK.Size = New System.Drawing.Size(85, 30)
         Me.btnOK.TabIndex = 69
@@ -716,7 +716,7 @@ Partial Class frmCertificate
         'btnCancel
         '
         Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.btnCancel.Location = New System.Drawing.Point(662, 741)
+        Me.btnCancel.Location = New System.Drawing.Point(662, 697)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.Size = New System.Drawing.Size(85, 30)
         Me.btnCancel.TabIndex = 70
@@ -727,7 +727,7 @@ Partial Class frmCertificate
         '
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
         Me.CancelButton = Me.btnCancel
-        Me.ClientSize = New System.Drawing.Size(760, 783)
+        Me.ClientSize = New System.Drawing.Size(760, 739)
         Me.ControlBox = False
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnOK)
@@ -802,7 +802,7 @@ Partial Class frmCertificate
         Me.MinimizeBox = False
         Me.Name = "frmCertificate"
         Me.ShowInTaskbar = False
-        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterParent
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Calibration Certificate"
         Me.grpLanguage.ResumeLayout(False)
         Me.grpLanguage.PerformLayout()

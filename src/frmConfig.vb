@@ -15,14 +15,29 @@ Public Class frmConfig
     Private m_Setting As Setting
 
     ''' <summary>
-    ''' Shows the properties of a Setting except the hidden ones.
+    ''' Gives the properties of one Setting except the hidden ones. It is added to the copy shown
+    ''' to a user, so the grid leaves out the rights.
     ''' </summary>
+    Private Class SettingViewProvider
+        Inherits TypeDescriptionProvider
+        Private m_Hide() As String
+
+        Sub New(ByVal parent As TypeDescriptionProvider, ByVal hide() As String)
+            MyBase.New(parent)
+            m_Hide = hide
+        End Sub
+
+        Public Overrides Function GetTypeDescriptor(ByVal objectType As Type, ByVal instance As Object) As ICustomTypeDescriptor
+            Return New SettingView(MyBase.GetTypeDescriptor(objectType, instance), m_Hide)
+        End Function
+    End Class
+
     Private Class SettingView
         Inherits CustomTypeDescriptor
         Private m_Hide() As String
 
-        Sub New(ByVal value As Setting, ByVal hide() As String)
-            MyBase.New(TypeDescriptor.GetProvider(value).GetTypeDescriptor(value))
+        Sub New(ByVal parent As ICustomTypeDescriptor, ByVal hide() As String)
+            MyBase.New(parent)
             m_Hide = hide
         End Sub
 
@@ -58,7 +73,8 @@ Public Class frmConfig
                 txtPassword.Text = "" & g_Setting.Password
                 txtPasswordConfirm.Text = txtPassword.Text
             Else
-                pgdSetting.SelectedObject = New SettingView(m_Setting, RIGHT_PROPERTIES)
+                TypeDescriptor.AddProvider(New SettingViewProvider(TypeDescriptor.GetProvider(m_Setting), RIGHT_PROPERTIES), m_Setting)
+                pgdSetting.SelectedObject = m_Setting
                 lblPassword.Visible = False
                 txtPassword.Visible = False
                 lblPasswordConfirm.Visible = False

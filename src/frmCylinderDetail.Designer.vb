@@ -211,7 +211,7 @@ Partial Class frmCylinderDetail
         '
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
         Me.CancelButton = Me.btnCancel
-        Me.ClientSize = New System.Drawing.Size(590, 474)
+        Me.ClientSize = New System.Drawing.Size(590, 484)
         Me.ControlBox = False
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnOK)

@@ -81,7 +81,42 @@ Namespace Jet
             For Each t As Tok In toks
                 If Not t.Drop Then sb.Append(t.Text)
             Next
-            Return sb.ToString()
+            Return WrapUnionOrderBy(toks, sb.ToString())
+        End Function
+
+        ' "SELECT .. UNION SELECT .. ORDER BY X" -> "SELECT * FROM (SELECT .. UNION SELECT ..) ORDER BY X".
+        ' Jet sorts a compound SELECT by its output column names; SQLite resolves the terms against
+        ' each member's tables and fails when a name there is qualified (QD.SERIALNO) or ambiguous.
+        Private Shared Function WrapUnionOrderBy(ByVal toks As List(Of Tok), ByVal sqlText As String) As String
+            Dim depth As Integer = 0, hasUnion As Boolean = False, orderAt As Integer = -1
+            For i As Integer = 0 To toks.Count - 1
+                Dim t As Tok = toks(i)
+                If t.Drop Then Continue For
+                If t.Kind = TokKind.Punct AndAlso t.Text = "(" Then depth += 1
+                If t.Kind = TokKind.Punct AndAlso t.Text = ")" Then depth -= 1
+                If depth <> 0 Then Continue For
+                If IsWord(t, "UNION") Then hasUnion = True : orderAt = -1
+                If hasUnion AndAlso IsWord(t, "ORDER") Then
+                    Dim nx As Integer = NextSig(toks, i)
+                    If nx >= 0 AndAlso IsWord(toks(nx), "BY") Then orderAt = i
+                End If
+            Next
+            If orderAt < 0 Then Return sqlText
+            Dim inner As New StringBuilder(), order As New StringBuilder()
+            For i As Integer = 0 To toks.Count - 1
+                Dim t As Tok = toks(i)
+                If t.Drop Then Continue For
+                If i < orderAt Then inner.Append(t.Text) : Continue For
+                ' a qualified name X.Y in the ORDER BY becomes the output column name Y
+                Dim nx As Integer = NextSig(toks, i)
+                If (t.Kind = TokKind.Word OrElse t.Kind = TokKind.Bracket) AndAlso Not IsWord(t, "BY") AndAlso _
+                   nx = i + 1 AndAlso toks(nx).Kind = TokKind.Punct AndAlso toks(nx).Text = "." Then
+                    toks(nx).Drop = True
+                    Continue For
+                End If
+                order.Append(t.Text)
+            Next
+            Return "SELECT * FROM (" & inner.ToString() & ") " & order.ToString()
         End Function
 
         Private Shared Function TryMatchDate(ByVal m As Match, ByRef d As Date) As Boolean
