@@ -2,7 +2,8 @@
 ' (System.Management), which Mono does not implement. It answers only the query GetCommPort makes,
 ' SELECT * FROM Win32_USBControllerDevice, with one object a device that the FTDI driver has left
 ' under HKLM\SYSTEM\CurrentControlSet\Enum\FTDIBUS\<device id>\<instance>. "Dependent" holds the
-' device's object path as WMI writes it.
+' device's object path as WMI writes it. A device counts as plugged in while the port its
+' Device Parameters\PortName names exists (on Linux the port is a device path).
 Imports System.Collections
 Imports System.Collections.Generic
 Imports Microsoft.Win32
@@ -66,6 +67,7 @@ Namespace System.Management
                 For Each deviceId As String In bus.GetSubKeyNames()
                     Using device As RegistryKey = bus.OpenSubKey(deviceId)
                         For Each instance As String In device.GetSubKeyNames()
+                            If Not IsPresent(device, instance) Then Continue For
                             Dim properties As New Dictionary(Of String, Object)
                             properties("Antecedent") = "\\" & Environment.MachineName & "\" & m_Scope & ":Win32_USBController.DeviceID=""PCI\\USB"""
                             properties("Dependent") = "\\" & Environment.MachineName & "\" & m_Scope & ":Win32_PnPEntity.DeviceID=""FTDIBUS\" & deviceId & "\" & instance & """"
@@ -75,6 +77,15 @@ Namespace System.Management
                 Next
             End Using
             Return New ManagementObjectCollection(items)
+        End Function
+
+        Private Function IsPresent(ByVal device As RegistryKey, ByVal instance As String) As Boolean
+            Using params As RegistryKey = device.OpenSubKey(instance & "\Device Parameters")
+                If params Is Nothing Then Return False
+                Dim port As String = CStr(params.GetValue("PortName", ""))
+                If port.StartsWith("/") Then Return IO.File.Exists(port)
+                Return port <> ""
+            End Using
         End Function
     End Class
 
