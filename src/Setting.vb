@@ -930,8 +930,8 @@ Public Class Setting
         Current.WriteValueToIniFile("AlamCheck", "Threshold", g_Cradles(0).AlarmCheckThreshold.Data1 & vbTab & g_Cradles(0).AlarmCheckThreshold.Data2 & vbTab & g_Cradles(0).AlarmCheckThreshold.Data3, selectFilename)
 
 
-        For result = 1 To 30
-            ' g_Cradles(0) must be a CradleGX6000 here, or CType throws an InvalidCastException.
+        ' Only a BRAVANIA-6000 master (CradleGX6000) holds adsorbed gases.
+        For result = 1 To IIf(TypeOf g_Cradles(0) Is CradleGX6000, 30, 0)
             With CType(g_Cradles(0), CradleGX6000)
                 ' These entries carry four fields without the unit and go to Current.bravania, while
                 ' ReadSetting parses five fields from AdsorbedGas.tsv.

@@ -3,6 +3,8 @@
  * TIOCSBRK/TIOCCBRK, TIOCGSERIAL/TIOCSSERIAL), which makes Mono's SerialPort.Open fail.
  * Preloaded (LD_PRELOAD), this library answers them from a per-descriptor line state
  * when the kernel refuses them, so SerialPort Open/Write/Read work on a pty.
+ * A pty also drops the parity bit (PARENB) from its settings, and glibc's tcsetattr then
+ * reports EINVAL; such a call is retried without parity (the bytes on a pty carry none).
  * Build: cc -shared -fPIC -O2 -o ptyshim.so ptyshim.c -ldl */
 #define _GNU_SOURCE
 #include <dlfcn.h>
@@ -10,6 +12,7 @@
 #include <stdarg.h>
 #include <string.h>
 #include <sys/ioctl.h>
+#include <termios.h>
 
 static int (*real_ioctl)(int, unsigned long, ...);
 static int lines[1024];   /* modem lines per fd */
@@ -48,4 +51,20 @@ int ioctl(int fd, unsigned long req, ...)
         return 0;
     }
     return rc;
+}
+
+int tcsetattr(int fd, int act, const struct termios *t)
+{
+    static int (*real_tcsetattr)(int, int, const struct termios *);
+    struct termios t2;
+    int rc;
+
+    if (!real_tcsetattr)
+        real_tcsetattr = (int (*)(int, int, const struct termios *))dlsym(RTLD_NEXT, "tcsetattr");
+    rc = real_tcsetattr(fd, act, t);
+    if (rc == 0 || errno != EINVAL || !t || !(t->c_cflag & PARENB))
+        return rc;
+    t2 = *t;
+    t2.c_cflag &= ~(PARENB | PARODD | CMSPAR);
+    return real_tcsetattr(fd, act, &t2);
 }
