@@ -22,4 +22,11 @@ Partial Class BaseCradle
         End Get
     End Property
 
+    ''' <summary>The station's gas data base entry idx (1..34) as last read by GasDBRead.</summary>
+    Friend ReadOnly Property GasDB(ByVal idx As Integer) As StructureCommandResponse49
+        Get
+            Return m_GasDB(idx - 1)
+        End Get
+    End Property
+
 End Class

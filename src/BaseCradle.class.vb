@@ -576,6 +576,18 @@ Public MustInherit Class BaseCradle
         r(42) = TatchCorrectRead()
         r(43) = AlarmCheckThresholdRead()
         r(44) = SDcardStsRead()
+        ' The master holds the gas data base and the inlets (cylinders); UpdateCylinder mirrors them
+        ' after this read, as frmCylinder's RecoverBRAVANIA does.
+        If m_SlaveNo = 1 Then
+            For i As Integer = 1 To 34
+                GasDBRead(i)
+            Next
+            For i As Integer = 1 To 6
+                InletRead(i)
+                InletOnOffRead(i)
+                If m_ActualGasOnOffFunc Then ActualGasOnOffRead(i)
+            Next
+        End If
         For i As Integer = 0 To r.Length - 1
             If rtn <> 0 Then Exit For
             rtn = r(i)

@@ -617,7 +617,7 @@ Partial Public Class CX5
                     If ret <> 0 Then
                         Me.Downloaded = False
                     End If
-                    ret = CalibrationHistoryFileRead("", #1/1/1900#, #1/1/1900#, oConn, filename, True)
+                    ret = CalibrationHistoryFileRead("", #12/31/1899#, #12/31/1899#, oConn, filename, True)
                     If ret <> 0 Then
                         Me.Downloaded = False
                     End If

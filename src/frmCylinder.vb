@@ -228,7 +228,7 @@ Partial Public Class frmCylinder
         Try
             ' Editing is refused while the main form's cylinder button is disabled; the same check
             ' guards Clear, OK and the read-back on Cancel.
-            If g_MainForm.btnCylinders.Enabled = False Then
+            If g_MainForm.CylindersEnabled = False Then
                 msg = g_ClsAppMessage.GetMessage("Message670")
                 MessageBox.Show(msg, Application.ProductName, _
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -271,7 +271,7 @@ Partial Public Class frmCylinder
 
         Try
 
-            If g_MainForm.btnCylinders.Enabled = False Then
+            If g_MainForm.CylindersEnabled = False Then
                 msg = g_ClsAppMessage.GetMessage("Message670")
                 MessageBox.Show(msg, Application.ProductName, _
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -336,12 +336,12 @@ Partial Public Class frmCylinder
 
             ' When the button is disabled, only the message is shown; the form still closes
             ' without reading the device back.
-            If g_MainForm.btnCylinders.Enabled = False Then
+            If g_MainForm.CylindersEnabled = False Then
                 msg = g_ClsAppMessage.GetMessage("Message670")
                 MessageBox.Show(msg, Application.ProductName, _
                                 MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
-            If g_MainForm.btnCylinders.Enabled Then
+            If g_MainForm.CylindersEnabled Then
                 System.Windows.Forms.Cursor.Current = Cursors.WaitCursor
 
                 m_fmWaiting = New frmWaiting
@@ -414,13 +414,16 @@ Partial Public Class frmCylinder
     Private Sub frmCylinder_Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Closed
         ' Owner must be set by whoever shows this form, or this line throws.
         Me.Owner.RemoveOwnedForm(Me)
-        Me.Dispose()
+        ' Shown modally, the form is disposed by the caller after ShowDialog. Under Mono a modal form
+        ' disposed in its own Closed event leaves ShowDialog waiting for ever.
+        If Not Me.Modal Then Me.Dispose()
     End Sub
 
     ''' <summary>
-    ''' Writes the cylinder on/off and actual-gas flags of T_CYLINDER to the first cradle, the
-    ''' reverse of RecoverBRAVANIA. A failed write is logged and the rest still run; the last
-    ''' nonzero code is returned.
+    ''' Writes the cylinders of T_CYLINDER / R_GAS to the first cradle, the reverse of
+    ''' RecoverBRAVANIA: each inlet's gases (GI, by the station's gas data base index; a gas the
+    ''' data base lacks is added first), then the on/off and actual-gas flags. A failed write is
+    ''' logged and the rest still run; the last nonzero code is returned.
     ''' </summary>
     Private Function UpdateBRAVANIA() As Integer
         Dim dbObj As OleDbCon = Nothing
@@ -437,7 +440,8 @@ Partial Public Class frmCylinder
                 intNo = CInt(pDbReader.GetValue(0))
                 ' The cradle has inlets 1 to 6 only.
                 If intNo >= 1 And intNo <= 6 Then
-                    intRet = g_Cradles(0).InletOnOffWrite(CBool(IIf(IsDBNull(pDbReader.GetValue(1)), False, pDbReader.GetValue(1))), intNo)
+                    intRet = WriteInletGas(dbObj, intNo)
+                    If intRet = 0 Then intRet = g_Cradles(0).InletOnOffWrite(CBool(IIf(IsDBNull(pDbReader.GetValue(1)), False, pDbReader.GetValue(1))), intNo)
                     If intRet = 0 AndAlso g_Cradles(0).ActualGasOnOffFunc = True Then
                         intRet = g_Cradles(0).ActualGasOnOffWrite(CBool(IIf(IsDBNull(pDbReader.GetValue(2)), False, pDbReader.GetValue(2))), intNo)
                     End If
@@ -449,6 +453,7 @@ Partial Public Class frmCylinder
                 End If
             Loop
             pDbReader.Close()
+            g_Cradles(0).InletSync()
 
         Catch ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
@@ -458,6 +463,62 @@ Partial Public Class frmCylinder
         End Try
 
         Return intResult
+    End Function
+
+    ''' <summary>
+    ''' Writes the R_GAS gases of cylinder intNo to inlet intNo of the station (InletWrite), each
+    ''' as its index in the station's gas data base, then reads the inlet back.
+    ''' </summary>
+    Private Function WriteInletGas(ByVal dbObj As OleDbCon, ByVal intNo As Integer) As Integer
+        Dim inlet As BaseCommunication.StructureCommandResponse48
+        Dim pDbReader As System.Data.Common.DbDataReader
+        Dim i As Integer = 0
+        Dim intRet As Integer
+
+        ReDim inlet.GI(5)
+        For k As Integer = 0 To 5
+            inlet.GI(k).Name = ""
+        Next
+        pDbReader = dbObj.SelectSql("SELECT SYMBOL, CONCENTRATION, UNIT FROM R_GAS WHERE CYLINDERNO = ? ORDER BY NO", intNo)
+        Do While pDbReader.Read() AndAlso i <= 5
+            inlet.GI(i).Name = Trim(g_ClsStringHandler.DBNull2NullStr(pDbReader.GetValue(0)))
+            inlet.GI(i).Concentration = g_ClsStringHandler.DBNull2NullStr(pDbReader.GetValue(1))
+            inlet.GI(i).UnitStr = Trim(g_ClsStringHandler.DBNull2NullStr(pDbReader.GetValue(2)))
+            i += 1
+        Loop
+        pDbReader.Close()
+
+        For k As Integer = 0 To 5
+            If inlet.GI(k).Name = "" Then Continue For
+            inlet.GI(k).DBidx = GasDBIndex(inlet.GI(k).Name)
+            If inlet.GI(k).DBidx = 0 Then
+                ' Not in the station's gas data base yet: add it, then read the data base again.
+                Dim gas As New BaseCommunication.StructureCommandResponse49
+                gas.Name = inlet.GI(k).Name
+                gas.LongName = inlet.GI(k).Name
+                gas.CalValue = inlet.GI(k).Concentration
+                gas.UnitStr = inlet.GI(k).UnitStr
+                intRet = g_Cradles(0).GasDBWrite(gas)
+                If intRet <> 0 Then Return intRet
+                For j As Integer = 1 To 34
+                    g_Cradles(0).GasDBRead(j)
+                Next
+                inlet.GI(k).DBidx = GasDBIndex(inlet.GI(k).Name)
+                If inlet.GI(k).DBidx = 0 Then inlet.GI(k).Name = ""
+            End If
+        Next
+
+        intRet = g_Cradles(0).InletWrite(intNo, inlet)
+        If intRet <> 0 Then Return intRet
+        Return g_Cradles(0).InletRead(intNo)
+    End Function
+
+    ''' <summary>Index (1..34) of the gas named symbol in the station's gas data base, 0 when none.</summary>
+    Private Function GasDBIndex(ByVal symbol As String) As Integer
+        For j As Integer = 1 To 34
+            If String.Compare(Trim("" & g_Cradles(0).GasDB(j).Name), symbol, True) = 0 Then Return j
+        Next
+        Return 0
     End Function
 
     Private Function RecoverBRAVANIA() As Integer
@@ -513,7 +574,7 @@ Partial Public Class frmCylinder
             Exit Sub
         End If
 
-        If g_MainForm.btnCylinders.Enabled = False Then
+        If g_MainForm.CylindersEnabled = False Then
             msg = g_ClsAppMessage.GetMessage("Message670")
             MessageBox.Show(msg, Application.ProductName, _
                             MessageBoxButtons.OK, MessageBoxIcon.Exclamation)

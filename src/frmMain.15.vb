@@ -82,6 +82,7 @@ Partial Public Class frmMain
 
     Private Sub EnableMenu_(ByVal isEnable As Boolean)
         btnCylinders.Enabled = isEnable
+        m_CylindersEnabled = isEnable
         btnBRAVANIA.Enabled = isEnable
     End Sub
 
@@ -401,6 +402,7 @@ Partial Public Class frmMain
 
             btnBRAVANIA.Enabled = True
             btnCylinders.Enabled = True
+            m_CylindersEnabled = True
 
         ElseIf type = 1 Then
             pnlCancel.Visible = True
@@ -410,6 +412,7 @@ Partial Public Class frmMain
 
             btnBRAVANIA.Enabled = False
             btnCylinders.Enabled = False
+            m_CylindersEnabled = False
 
         ElseIf type = -1 Then
             pnlCancel.Visible = False
@@ -419,6 +422,7 @@ Partial Public Class frmMain
 
             btnBRAVANIA.Enabled = False
             btnCylinders.Enabled = False
+            m_CylindersEnabled = False
 
         ElseIf type = -2 Then
             pnlCancel.Visible = True
@@ -428,6 +432,7 @@ Partial Public Class frmMain
 
             btnBRAVANIA.Enabled = False
             btnCylinders.Enabled = False
+            m_CylindersEnabled = False
 
         End If
 

@@ -23,4 +23,15 @@ Partial Public Class frmMain
         Next
     End Sub
 
+    ' btnCylinders' own setting (CommandEnable_, EnableMenu_). Under Mono a modal form such as
+    ' frmCylinder disables its owner through Enabled, so btnCylinders.Enabled reads False while it is
+    ' open; on Windows only the window is disabled and the button still tells whether an operation runs.
+    Private m_CylindersEnabled As Boolean = True
+
+    Friend ReadOnly Property CylindersEnabled() As Boolean
+        Get
+            Return m_CylindersEnabled
+        End Get
+    End Property
+
 End Class

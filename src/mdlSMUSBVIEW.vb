@@ -114,7 +114,6 @@ Public Module mdlSMUSBVIEW
                                 con = ""
                                 bb = ""
                                 rs = ""
-                                pnflen = ""
                                 strPnF = ""
                                 bc = ""
                                 Sl = ""

@@ -1,7 +1,7 @@
 -- System database (g_SysDataLocation, DB\System.mdb): made from this script on the first
 -- start when the file is missing.
 -- Column types: TEXT (Jet Text/Memo; compared without regard to case, as Jet does), INT (Jet
--- Integer/Long), REAL (Jet Single/Double), BOOLEAN (Jet Yes/No: -1 / 0) and DATETEXT (Jet Date/Time,
+-- Integer/Long), REAL (Jet Single/Double), BOOLEAN (Jet Yes/No: -1 / 0, never Null: No when an insert leaves it out) and DATETEXT (Jet Date/Time,
 -- stored as the sortable text 'yyyy-MM-dd HH:mm:ss'). Keys are given by the program (MAX+1)
 -- and are indexed, not constrained.
 
@@ -15,8 +15,8 @@ CREATE TABLE [M_CYLINDER] (
     [NAME] TEXT COLLATE NOCASE,
     [PARTNO] TEXT COLLATE NOCASE,
     [EXPIRATION] DATETEXT,
-    [ACTIVE] BOOLEAN,
-    [ACTUALGAS] BOOLEAN
+    [ACTIVE] BOOLEAN DEFAULT 0,
+    [ACTUALGAS] BOOLEAN DEFAULT 0
 );
 
 CREATE TABLE [T_CYLINDER] (
@@ -24,8 +24,8 @@ CREATE TABLE [T_CYLINDER] (
     [NAME] TEXT COLLATE NOCASE,
     [LOTNO] TEXT COLLATE NOCASE,
     [EXPIRATION] DATETEXT,
-    [ACTIVE] BOOLEAN,
-    [ACTUALGAS] BOOLEAN
+    [ACTIVE] BOOLEAN DEFAULT 0,
+    [ACTUALGAS] BOOLEAN DEFAULT 0
 );
 
 CREATE TABLE [R_GAS] (

@@ -140,9 +140,11 @@ Partial Public Class Detector
                 If op = "W" Then m_Store("GJ") = data
                 Return GasData()
             Case "SO"
-                Return PerSensor(Function(s) Format(s.CalDate, "yyMMddHHmmss") & Fmt5(s, s.CalBefore) & Fmt5(s, s.CalAfter), "".PadRight(12, "0"c) & "*****" & "*****") & If(m_Is6000, ",HH,HH", "")
+                ' An empty sensor place answers zeros: LastCalibrationRead / LastBumpRead read a number
+                ' before and after for every one of the SensorCmdCount places.
+                Return PerSensor(Function(s) Format(s.CalDate, "yyMMddHHmmss") & Fmt5(s, s.CalBefore) & Fmt5(s, s.CalAfter), "".PadRight(22, "0"c)) & If(m_Is6000, ",HH,HH", "")
             Case "BO"
-                Return PerSensor(Function(s) Format(s.BumpDate, "yyMMddHHmmss") & Fmt5(s, s.BumpBefore) & Fmt5(s, s.BumpAfter), "".PadRight(12, "0"c) & "*****" & "*****") & If(m_Is6000, ",HH,HH", "")
+                Return PerSensor(Function(s) Format(s.BumpDate, "yyMMddHHmmss") & Fmt5(s, s.BumpBefore) & Fmt5(s, s.BumpAfter), "".PadRight(22, "0"c)) & If(m_Is6000, ",HH,HH", "")
             Case "SZ"
                 ' zero calibration: W starts it, R gives the zero values, C the judges
                 If op = "W" Then r.BusyUntil = Now.AddSeconds(1) : Return ACK

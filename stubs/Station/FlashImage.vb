@@ -2,7 +2,7 @@
 ' (EA/E0 blocks) and the detector serves block by block (EP), in the layout DownloadLogs parses:
 ' GX-6000 (1 MB): power on/off records at 0x0000, one interval trend session at 0x40000 (log
 ' header, EE EE, 4-byte readings, trailer), calibration / bump history pages at 0x70000 from the
-' runs done in the station. CX-5 (128 KB): erased image (no logs).
+' runs done in the station. CX-5 (128 KB): FlashImageCX5.vb.
 Partial Public Class Detector
     Private Const INTERVAL_SP As Integer = &H40000
     Private Const CAL_SP As Integer = &H70000
@@ -49,6 +49,9 @@ Partial Public Class Detector
             WritePower(img)
             If m_LogStart <> Date.MinValue Then WriteInterval(img)
             WriteCalHistory(img)
+            WriteGasEvent(img)
+        Else
+            WriteCX5(img)
         End If
         m_Image = img
     End Sub

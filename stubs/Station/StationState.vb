@@ -121,11 +121,15 @@ Public Class StationState
                 If w.Length < 3 Then Return "set <cmd> <payload>"
                 m_Store(w(1)) = line.Substring(line.IndexOf(w(1)) + 3)
                 Return w(1) & " = " & m_Store(w(1))
+            Case "cradles"
+                ' cradles <n>: the station reports only its first n cradles (slaves switched on later)
+                m_Shown = If(no < 1, Integer.MaxValue, no)
+                Return "cradles shown " & no
             Case "status"
                 Tick()
                 Return StatusPayload()
         End Select
-        Return "unknown (dock n | undock n | set cmd payload | status)"
+        Return "unknown (dock n | undock n | set cmd payload | cradles n | status)"
     End Function
 #End Region
 
@@ -360,9 +364,11 @@ Public Class StationState
 #End Region
 
 #Region "Status, runs and results"
+    Private m_Shown As Integer = Integer.MaxValue     ' cradles the Y0 reply lists ("cradles n")
+
     Private Function StatusPayload() As String
         Dim sb As New StringBuilder("20")
-        For Each s As Slot In m_Slots
+        For Each s As Slot In m_Slots.Take(m_Shown)
             ' With the PC display on, a ready slot whose detector the PC has read is under PC control.
             Dim st As Integer = If(m_PCDisp AndAlso s.PCTaken AndAlso s.Status = ST_READY, ST_PC, s.Status)
             sb.Append(","c).Append(Hex(st).PadLeft(2, "0"c)).Append(Hex(s.SubStatus).PadLeft(2, "0"c))
@@ -525,14 +531,47 @@ Public Class StationState
         Return Frame(head & modStation.NAK)
     End Function
 
-    ''' <summary>Results held by the station, one line per gas of each slot with a result.</summary>
+    ''' <summary>When the station took each result list (a run makes a new list), for DATE TIME.</summary>
+    Private m_ResultTime As New Dictionary(Of List(Of String()), Date)
+
+    ''' <summary>
+    ''' Results held by the station as an exported log file, the layout mdlSMUSBVIEW.ReadLog reads:
+    ''' one record per slot with a bump test or calibration result, lines "LABEL" padded to 13, ":",
+    ''' then the values after tabs; an empty line ends a record. Every gas position is listed, an
+    ''' empty one as "---"; no value is "*****" (readings) or "****" (PASS/FAIL, sensor life).
+    ''' </summary>
     Private Function TestLog() As String
         Dim sb As New StringBuilder
+        Dim sid As String = CradleCmd(1, "N1", "R", "").Split(","c)(0)
         For Each s As Slot In m_Slots
-            If s.Det Is Nothing Then Continue For
-            For Each r As String() In s.Results
-                sb.Append(s.No).Append(","c).Append(s.Det.Serial.Trim()).Append(","c).Append(String.Join(",", r)).Append(vbCrLf)
-            Next
+            ' The results stay after the PC ends the run (SX,E clears ResultFlag only).
+            If s.Det Is Nothing OrElse s.Results.Count = 0 Then Continue For
+            If Not m_ResultTime.ContainsKey(s.Results) Then m_ResultTime(s.Results) = Now
+            Dim res As List(Of String()) = s.Results
+            Dim col As Func(Of Func(Of String(), String), String) = _
+                Function(f) String.Join(vbTab, res.Select(Function(r) If(r(0) = "", "---", f(r))))
+            ' A calibration gives every sensor a zero reading (field 7); a bump test leaves it empty.
+            Dim cal As Boolean = res.Any(Function(r) r(0) <> "" AndAlso r(7) <> "*****")
+            Dim line As Action(Of String, String) = Sub(lbl, v) sb.Append(lbl.PadRight(13)).Append(":"c).Append(vbTab).Append(v).Append(vbCrLf)
+            line("MODEL", If(m_Is6000, "GX-6000", "CX-5"))
+            ' A CX-5 serial is read as 16 characters, so it keeps its padding.
+            line("SERIAL NO", If(m_Is6000, s.Det.Serial.Trim(), s.Det.Serial))
+            line("STATION ID", sid)
+            line("USER ID", "")
+            line("DATE TIME", m_ResultTime(res).ToString("yyyy/MM/dd" & vbTab & "HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
+            line("ITEM", If(cal, "CALIBRATION", "BUMP TEST"))
+            line("GAS NAME", col(Function(r) r(0)))
+            line("TEST GAS", col(Function(r) r(2)))
+            If cal Then
+                line("BEFORE CAL", col(Function(r) r(5)))
+                line("AFTER CAL", col(Function(r) If(r(6) = "PASS", r(2), r(5))))
+                line("PASS/FAIL?", col(Function(r) r(6)))
+            Else
+                line("TEST RESULT", col(Function(r) r(3)))
+                line("PASS/FAIL?", col(Function(r) r(4)))
+            End If
+            line("SENSOR LIFE", col(Function(r) "****"))
+            sb.Append(vbCrLf)
         Next
         Return sb.ToString()
     End Function

@@ -1,0 +1,99 @@
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports DockingPC2
+
+''' <summary>
+''' Runs the docking-station simulator (stubs/station.sh) on a pty of its own and the main window
+''' over it, as the start command does; the program finds the station through its own COM thread.
+''' </summary>
+Public Class StationFixture
+    Implements IDisposable
+
+    Private m_Station As Process
+    Public ReadOnly Port As String = "/tmp/dpc2test-" & Process.GetCurrentProcess().Id
+
+    Public Sub New()
+        TestEnvironment.Prepare()
+        Dim root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", ".."))
+        Dim info As New ProcessStartInfo("bash", "stubs/station.sh 6000 3")
+        info.WorkingDirectory = root
+        info.UseShellExecute = False
+        info.EnvironmentVariables("BRAVANIA_PORT") = Port
+        m_Station = Process.Start(info)
+        Assert.True(WaitFor(Function() File.Exists(Port), 30), "the simulator did not start")
+        ' The station downloads each detector that docks (its "download at docking" setting).
+        Control("set DF 1")
+        Thread.Sleep(2000)
+        g_MainForm = New frmMain
+        g_MainForm.Show()
+    End Sub
+
+    ''' <summary>Pumps the window's messages until the condition holds or the time is up.</summary>
+    Public Shared Function WaitFor(ByVal condition As Func(Of Boolean), ByVal seconds As Integer) As Boolean
+        Dim limit As Date = Now.AddSeconds(seconds)
+        Do
+            Application.DoEvents()
+            If condition() Then Return True
+            Thread.Sleep(50)
+        Loop While Now < limit
+        Return False
+    End Function
+
+    ''' <summary>Sends a line to the simulator's control input (dock n, undock n, set ...).</summary>
+    Public Sub Control(ByVal line As String)
+        File.AppendAllText(Port & "-station.ctl", line & vbLf)
+    End Sub
+
+    Public Function DockedCount() As Integer
+        Dim n As Integer = 0
+        For Each c As BaseCradle In g_Cradles
+            If c.Device IsNot Nothing Then n += 1
+        Next
+        Return n
+    End Function
+
+    ''' <summary>Waits until the program has registered the three cradles and the two docked detectors.</summary>
+    Public Sub WaitForStation()
+        Assert.True(WaitFor(Function() g_Cradles.Count = 3 AndAlso DockedCount() = 2, 90), "station or detectors not found")
+    End Sub
+
+    ''' <summary>Waits until both detectors are downloaded and the main window is back in standby.</summary>
+    Public Sub WaitForStandby()
+        WaitForStation()
+        Assert.True(WaitFor(Function() LogCount("SELECT COUNT(*) FROM LOG_HEAD WHERE TYPES = 1 AND SERIALNO IN ('GX6K1001', 'GX6K1002')") = 2 _
+            AndAlso g_MainForm.Status = frmMain.EnumStatus.STANDBY, 240), "downloads did not end")
+    End Sub
+
+    ''' <summary>Starts a station job as the automatic processing does: every docked detector, no dialogs.</summary>
+    Public Sub StartJob(ByVal name As String)
+        GetType(frmMain).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(g_MainForm, New Object() {CInt(BaseCradle.EnumBRAVANIAStatus.Standby)})
+    End Sub
+
+    ''' <summary>A number read from the log database.</summary>
+    Public Shared Function LogCount(ByVal sql As String) As Integer
+        Dim con As New General.OleDbCon(g_Setting.DataLocation, "", 1000, 10)
+        Try
+            Return CInt(con.SelectSqlScalar(sql))
+        Finally
+            con.Disconnect()
+        End Try
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Try
+            g_MainForm.StopThread()
+        Catch
+        End Try
+        If Not m_Station.HasExited Then
+            Process.Start("kill", "-TERM " & m_Station.Id).WaitForExit()
+            m_Station.WaitForExit(10000)
+        End If
+    End Sub
+End Class
+
+<CollectionDefinition("Station")>
+Public Class StationCollection
+    Implements ICollectionFixture(Of StationFixture)
+End Class
