@@ -50,7 +50,7 @@ Partial Public Class frmMain
         Dim aStrPortName As String
         Dim aCradles As Cradles
         Dim l As Integer
-        Dim aCradleGX6000 As CradleGX6000
+        Dim aCradleGX6000 As BaseCradle
         Dim aCradle As BaseCradle
 
         Try
@@ -151,7 +151,8 @@ Partial Public Class frmMain
                                     If (l < aCradle.SlaveCount) Then
                                         For z = l + 1 To aCradle.SlaveCount
 
-                                            aCradleGX6000 = New CradleGX6000()
+                                            ' A slave cradle is of the master's kind: CradleCX5 on a BRAVANIA-5.
+                                            If aCradle.Model = "BRAVANIA-5" Then aCradleGX6000 = New CradleCX5() Else aCradleGX6000 = New CradleGX6000()
                                             aCradleGX6000.Confirm = True
                                             aCradleGX6000.SlaveNo = CShort(z)
 

@@ -552,10 +552,9 @@ Partial Public Class frmMain
                     gas = g_Cradles(i).BravaniaResult.Gas(j - 1).Concentration
                     str = g_Cradles(i).BravaniaResult.Gas(j - 1).CalBefore
 
-                    If Trim(g_Cradles(i).BravaniaResult.Gas(j - 1).LifeWarning) = "OK" Then
-                        ' This branch assumes dev is a GX6000. Any other type throws
-                        ' InvalidCastException here, and the caller rolls back every device in
-                        ' the run.
+                    ' Only a GX6000 keeps sensor life warnings; a CX-5 has none.
+                    If Not TypeOf dev Is GX6000 Then
+                    ElseIf Trim(g_Cradles(i).BravaniaResult.Gas(j - 1).LifeWarning) = "OK" Then
                         CType(dev, GX6000).LifeWarn(j - 1) = 0
                     ElseIf Trim(g_Cradles(i).BravaniaResult.Gas(j - 1).LifeWarning) = "WARN" Then
                         CType(dev, GX6000).LifeWarn(j - 1) = 1

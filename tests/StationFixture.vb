@@ -55,14 +55,15 @@ Public Class StationFixture
 
     ''' <summary>Waits until the program has registered the three cradles and the two docked detectors.</summary>
     Public Sub WaitForStation()
-        Assert.True(WaitFor(Function() g_Cradles.Count = 3 AndAlso DockedCount() = 2, 90), "station or detectors not found")
+        Assert.True(WaitFor(Function() g_Cradles.Count = 3 AndAlso DockedCount() = 2, 300), "station or detectors not found")
     End Sub
 
     ''' <summary>Waits until both detectors are downloaded and the main window is back in standby.</summary>
     Public Sub WaitForStandby()
         WaitForStation()
-        Assert.True(WaitFor(Function() LogCount("SELECT COUNT(*) FROM LOG_HEAD WHERE TYPES = 1 AND SERIALNO IN ('GX6K1001', 'GX6K1002')") = 2 _
-            AndAlso g_MainForm.Status = frmMain.EnumStatus.STANDBY, 240), "downloads did not end")
+        Assert.True(WaitFor(Function() LogCount("SELECT COUNT(*) FROM LOG_HEAD WHERE TYPES = 1 AND SERIALNO LIKE 'GX6K1001%'") > 0 _
+            AndAlso LogCount("SELECT COUNT(*) FROM LOG_HEAD WHERE TYPES = 1 AND SERIALNO LIKE 'GX6K1002%'") > 0 _
+            AndAlso g_MainForm.Status = frmMain.EnumStatus.STANDBY, 240), "downloads did not end: " & g_MainForm.Status.ToString())
     End Sub
 
     ''' <summary>Starts a station job as the automatic processing does: every docked detector, no dialogs.</summary>

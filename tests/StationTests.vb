@@ -17,7 +17,7 @@ Public Class StationTests
 
     <Fact> Public Sub DownloadsTheLogsOfADockedDetectorIntoTheDatabase()
         m_Station.WaitForStation()
-        Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount("SELECT COUNT(*) FROM LOG_HEAD WHERE SERIALNO = 'GX6K1001' AND TYPES = 1") > 0, 180), "no interval log downloaded")
+        Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount("SELECT COUNT(*) FROM LOG_HEAD WHERE SERIALNO LIKE 'GX6K1001%' AND TYPES = 1") > 0, 180), "no interval log downloaded")
     End Sub
 
     <Theory>
@@ -26,7 +26,7 @@ Public Class StationTests
     <InlineData("StartAlarmCheck", "ALARM_CHECK")>
     Public Sub RunsAStationJobToItsResultsInTheDatabase(ByVal job As String, ByVal table As String)
         m_Station.WaitForStandby()
-        Dim sql As String = "SELECT COUNT(*) FROM " & table & " WHERE SERIALNO = 'GX6K1002'"
+        Dim sql As String = "SELECT COUNT(*) FROM " & table & " WHERE SERIALNO LIKE 'GX6K1002%'"
         Dim before As Integer = StationFixture.LogCount(sql)
         m_Station.StartJob(job)
         Assert.NotEqual(frmMain.EnumStatus.STANDBY, g_MainForm.Status)

@@ -142,7 +142,8 @@ Partial Public Class Detector
             Case "SO"
                 ' An empty sensor place answers zeros: LastCalibrationRead / LastBumpRead read a number
                 ' before and after for every one of the SensorCmdCount places.
-                Return PerSensor(Function(s) Format(s.CalDate, "yyMMddHHmmss") & Fmt5(s, s.CalBefore) & Fmt5(s, s.CalAfter), "".PadRight(22, "0"c)) & If(m_Is6000, ",HH,HH", "")
+                ' A CX-5 adds its H2 place (LastCalibrationRead reads SensorCmdCount + 1 fields).
+                Return PerSensor(Function(s) Format(s.CalDate, "yyMMddHHmmss") & Fmt5(s, s.CalBefore) & Fmt5(s, s.CalAfter), "".PadRight(22, "0"c)) & If(m_Is6000, ",HH,HH", "," & "".PadRight(22, "0"c))
             Case "BO"
                 Return PerSensor(Function(s) Format(s.BumpDate, "yyMMddHHmmss") & Fmt5(s, s.BumpBefore) & Fmt5(s, s.BumpAfter), "".PadRight(22, "0"c)) & If(m_Is6000, ",HH,HH", "")
             Case "SZ"
@@ -199,9 +200,9 @@ Partial Public Class Detector
             {"US", PerSensor(Function(s) "0", "0")}, {"UZ", "".PadRight(Count, "0"c)},
             {"PS", PerSensor(Function(s) Format(Now.AddYears(-1), "yyMMdd"), "000000")},
             {"SC", "00B4"}, {"BK", "001E"}, {"BV", "1"}, {"BW", "0"}, {"SW", "0"},
-            {"IG", "0,0"}, {"LW", "0"}, {"MO", "0,0000"}, {"MP", "0,0000"}, {"G1", "0,0,0,0"},
-            {"AN", "0,0,0,0,00"}, {"BU", "0,0,0"}, {"WB", "0,0,00"}, {"XB", "0,00"}, {"SE", "0,00"},
-            {"HA", "0000,0000,0000,0000,0000,0000,0000,0000"},
+            {"IG", "0,0"}, {"LW", "0"}, {"MO", "0,0000"}, {"MP", "0,0000"}, {"G1", "0,100,,,"},
+            {"AN", "0,0,0,0,00"}, {"BU", "1E,32,5A,0"}, {"WB", "0,0,1E,0"}, {"XB", "0,00"}, {"SE", "0,00"},
+            {"HA", String.Join(",", Enumerable.Repeat("0000", 16))},
             {"BY", "001E," & Format(Now.AddDays(-7), "yyMMdd")}, {"BZ", "00B4," & Format(Now.AddDays(-30), "yyMMdd")},
             {"XP", "003C"}, {"XT", "001E"}, {"UL", "08"}, {"AI", "00"}, {"AJ", "00"}}
         For Each kv In d
