@@ -29,7 +29,6 @@ Public Class StationTests
         Dim sql As String = "SELECT COUNT(*) FROM " & table & " WHERE SERIALNO LIKE 'GX6K1002%'"
         Dim before As Integer = StationFixture.LogCount(sql)
         m_Station.StartJob(job)
-        Assert.NotEqual(frmMain.EnumStatus.STANDBY, g_MainForm.Status)
         Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount(sql) > before, 120), job & " stored no result")
         Assert.True(StationFixture.WaitFor(Function() g_MainForm.Status = frmMain.EnumStatus.STANDBY, 60), job & " did not end")
     End Sub

@@ -201,7 +201,7 @@ Partial Public Class Detector
             {"PS", PerSensor(Function(s) Format(Now.AddYears(-1), "yyMMdd"), "000000")},
             {"SC", "00B4"}, {"BK", "001E"}, {"BV", "1"}, {"BW", "0"}, {"SW", "0"},
             {"IG", "0,0"}, {"LW", "0"}, {"MO", "0,0000"}, {"MP", "0,0000"}, {"G1", "0,100,,,"},
-            {"AN", "0,0,0,0,00"}, {"BU", "1E,32,5A,0"}, {"WB", "0,0,1E,0"}, {"XB", "0,00"}, {"SE", "0,00"},
+            {"AN", "0,0,1E,1E,1E"}, {"BU", "1E,32,5A,0"}, {"WB", "0,0,1E,0"}, {"XB", "0,00"}, {"SE", "0,00"},
             {"HA", String.Join(",", Enumerable.Repeat("0000", 16))},
             {"BY", "001E," & Format(Now.AddDays(-7), "yyMMdd")}, {"BZ", "00B4," & Format(Now.AddDays(-30), "yyMMdd")},
             {"XP", "003C"}, {"XT", "001E"}, {"UL", "08"}, {"AI", "00"}, {"AJ", "00"}}
