@@ -1,3 +1,4 @@
+Imports System.Windows.Forms
 Imports DockingPC2
 
 <Collection("Station")>
@@ -31,5 +32,19 @@ Public Class StationTests
         m_Station.StartJob(job)
         Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount(sql) > before, 120), job & " stored no result")
         Assert.True(StationFixture.WaitFor(Function() g_MainForm.Status = frmMain.EnumStatus.STANDBY, 60), job & " did not end")
+    End Sub
+
+    <Fact> Public Sub AnswersTheNetworkPingAsADockingStation()
+        Assert.Equal(PingBravaniaStatus.IsBravania, PingBRAVANIA("127.0.0.1"))
+    End Sub
+
+    <Fact> Public Sub F12CompactsTheLogDatabaseAndKeepsItsRecords()
+        m_Station.WaitForStandby()
+        Dim sql As String = "SELECT COUNT(*) FROM LOG_HEAD"
+        Dim before As Integer = StationFixture.LogCount(sql)
+        GetType(frmMain).GetMethod("frmMain_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
+            .Invoke(g_MainForm, New Object() {g_MainForm, New KeyEventArgs(Keys.F12)})
+        Assert.True(IO.File.Exists(g_Setting.DataLocation & ".old"))
+        Assert.Equal(before, StationFixture.LogCount(sql))
     End Sub
 End Class

@@ -13,16 +13,16 @@ Namespace JRO
             Dim dst As String = Jet.JetConnection.DataSourceOf(Destconnection)
             If Not File.Exists(src) Then Throw New FileNotFoundException("Could not find file '" & src & "'.", src)
             If File.Exists(dst) Then Throw New IOException("Database '" & dst & "' already exists.")
-            Using c As New SqliteConnection("Data Source=" & src & ";Version=3;")
+            ' Opened in the mode the program's connections use, so that no other connection has to
+            ' be closed for it.
+            Using c As New SqliteConnection("Data Source=" & src & ";Version=3;Journal Mode=WAL;")
                 c.Open()
                 Using cmd As SqliteCommand = c.CreateCommand()
                     cmd.CommandText = "PRAGMA busy_timeout = 10000"
                     cmd.ExecuteNonQuery()
-                    ' The write-ahead log is folded into the file and dropped, so the file can be
+                    ' The write-ahead log is folded into the file and emptied, so the file can be
                     ' moved afterwards without a stale log beside it.
                     cmd.CommandText = "PRAGMA wal_checkpoint(TRUNCATE)"
-                    cmd.ExecuteNonQuery()
-                    cmd.CommandText = "PRAGMA journal_mode = DELETE"
                     cmd.ExecuteNonQuery()
                     cmd.CommandText = "VACUUM INTO ?"
                     Dim p As SqliteParameter = cmd.CreateParameter()
