@@ -740,6 +740,8 @@ Public MustInherit Class BaseCradle
         Try
             If m_Device Is Nothing Then Exit Sub
             If m_Device.SerialNo <> serialNo Then Exit Sub
+            ' A device form still open for it closes with the countdown dialog (CloseByDeviceEject).
+            g_MainForm.CheckDeviceWin(serialNo, m_Device.Model)
             m_Device.Cradle = Nothing
             m_Device = Nothing
         Catch ex As Exception

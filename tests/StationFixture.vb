@@ -11,20 +11,28 @@ Public Class StationFixture
     Implements IDisposable
 
     Private m_Station As Process
-    Public ReadOnly Port As String = "/tmp/dpc2test-" & Process.GetCurrentProcess().Id
+    Public ReadOnly Port As String
 
     Public Sub New()
+        Me.New("6000", True)
+    End Sub
+
+    ''' <summary>A BRAVANIA-6000 ("6000") or BRAVANIA-5 ("5") station with three cradles.</summary>
+    Protected Sub New(ByVal kind As String, ByVal downloadAtDocking As Boolean)
         TestEnvironment.Prepare()
+        Port = "/tmp/dpc2test-" & Process.GetCurrentProcess().Id & "-" & kind
+        g_Cradles = New Cradles
         Dim root As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", ".."))
-        Dim info As New ProcessStartInfo("bash", "stubs/station.sh 6000 3")
+        Dim info As New ProcessStartInfo("bash", "stubs/station.sh " & kind & " 3")
         info.WorkingDirectory = root
         info.UseShellExecute = False
         info.EnvironmentVariables("BRAVANIA_PORT") = Port
         m_Station = Process.Start(info)
         Assert.True(WaitFor(Function() File.Exists(Port), 30), "the simulator did not start")
         ' The station downloads each detector that docks (its "download at docking" setting).
-        Control("set DF 1")
+        If downloadAtDocking Then Control("set DF 1")
         Thread.Sleep(2000)
+        If g_MainForm IsNot Nothing Then g_MainForm.Dispose()
         g_MainForm = New frmMain
         g_MainForm.Show()
     End Sub
@@ -83,15 +91,28 @@ Public Class StationFixture
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            g_MainForm.StopThread()
-        Catch
-        End Try
+        ' The COM thread is ended as the main window's closing ends it.
+        Dim comThread As Thread = CType(GetType(frmMain).GetField("m_COMCheckThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(g_MainForm), Thread)
+        comThread.Abort()
+        comThread.Join(10000)
         If Not m_Station.HasExited Then
             Process.Start("kill", "-TERM " & m_Station.Id).WaitForExit()
             m_Station.WaitForExit(10000)
         End If
     End Sub
+End Class
+
+Public Class Station5Fixture
+    Inherits StationFixture
+
+    Public Sub New()
+        MyBase.New("5", False)
+    End Sub
+End Class
+
+<CollectionDefinition("Station5")>
+Public Class Station5Collection
+    Implements ICollectionFixture(Of Station5Fixture)
 End Class
 
 <CollectionDefinition("Station")>
