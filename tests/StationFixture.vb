@@ -94,7 +94,8 @@ Public Class StationFixture
         ' The COM thread is ended as the main window's closing ends it.
         Dim comThread As Thread = CType(GetType(frmMain).GetField("m_COMCheckThread", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(g_MainForm), Thread)
         comThread.Abort()
-        comThread.Join(10000)
+        ' It may be waiting on an Invoke of the window, so the window's messages are pumped meanwhile.
+        WaitFor(Function() comThread.Join(50), 10)
         If Not m_Station.HasExited Then
             Process.Start("kill", "-TERM " & m_Station.Id).WaitForExit()
             m_Station.WaitForExit(10000)

@@ -12,7 +12,7 @@ cp -r ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/. tests/bin/
 xml=$(mktemp)
 set +e
 MONO_IOMAP=all MONO_REGISTRY_PATH="$(mktemp -d)" LD_PRELOAD="$PWD/stubs/ptyshim/ptyshim.so" \
-    xvfb-run -a mono tests/bin/xunit.console.exe tests/bin/DockingPC2.Tests.dll -noshadow -parallel none -xml "$xml"
+    xvfb-run -a mono tests/bin/xunit.console.exe tests/bin/DockingPC2.Tests.dll -noshadow -parallel none -appdomains denied -xml "$xml"
 rc=$?
 set -e
 passed=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
