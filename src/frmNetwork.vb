@@ -304,7 +304,7 @@ Public Class frmNetwork
             folder = Path.Combine(StartupDirectory, "log")
             If Not Directory.Exists(folder) Then Directory.CreateDirectory(folder)
             folder &= Path.DirectorySeparatorChar
-            fileName = "NETLOG_" & id.Replace(" ", "_").PadRight(11, "_"c).Substring(0, 11) & "_" & Format(Now, "yyyyMMddHHmmss") & ".txt"
+            fileName = "NETLOG_" & id.PadRight(11).Substring(0, 11) & "_" & Format(Now, "yyyyMMddHHmmss") & ".txt"
             File.WriteAllText(folder & fileName, GetCmdData(reply), System.Text.Encoding.Default)
 
             If chkTest.Checked Then

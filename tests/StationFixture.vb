@@ -12,6 +12,8 @@ Public Class StationFixture
 
     Private m_Station As Process
     Public ReadOnly Port As String
+    ''' <summary>The simulator's network address, one of its own so that runs side by side keep apart.</summary>
+    Public ReadOnly IP As String = "127.0.1." & (Process.GetCurrentProcess().Id Mod 250 + 2)
 
     Public Sub New()
         Me.New("6000", True)
@@ -27,6 +29,7 @@ Public Class StationFixture
         info.WorkingDirectory = root
         info.UseShellExecute = False
         info.EnvironmentVariables("BRAVANIA_PORT") = Port
+        info.EnvironmentVariables("BRAVANIA_IP") = IP
         m_Station = Process.Start(info)
         Assert.True(WaitFor(Function() File.Exists(Port), 30), "the simulator did not start")
         ' The station downloads each detector that docks (its "download at docking" setting).

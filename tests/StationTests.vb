@@ -34,8 +34,23 @@ Public Class StationTests
         Assert.True(StationFixture.WaitFor(Function() g_MainForm.Status = frmMain.EnumStatus.STANDBY, 60), job & " did not end")
     End Sub
 
-    <Fact> Public Sub AnswersTheNetworkPingAsADockingStation()
-        Assert.Equal(PingBravaniaStatus.IsBravania, PingBRAVANIA("127.0.0.1"))
+    <Fact> Public Sub ReadsTheStationOverTheNetworkUnderItsSerialAndTheDetectors()
+        Assert.Equal(PingBravaniaStatus.IsBravania, PingBRAVANIA(m_Station.IP))
+        ' The station holds the results of a run; they are read as frmNetwork reads a registered station.
+        m_Station.WaitForStandby()
+        m_Station.StartJob("StartBump")
+        Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount("SELECT COUNT(*) FROM BUMP") > 0 AndAlso g_MainForm.Status = frmMain.EnumStatus.STANDBY, 180), "no bump test")
+        Dim ini As New IniFile
+        ini.WriteValueToIniFile("Remote", "Count", "1", g_Setting.IniFileName)
+        ini.WriteValueToIniFile("Remote", "1", "Station" & vbTab & m_Station.IP, g_Setting.IniFileName)
+        Dim frm As New frmNetwork
+        frm.Show()
+        CType(frm.Controls.Find("lvwStation", True)(0), ListView).Items(0).Selected = True
+        CType(frm.Controls.Find("chkTest", True)(0), CheckBox).Checked = True
+        CType(frm.Controls.Find("btnRead", True)(0), Button).PerformClick()
+        frm.Close()
+        ' Stored under the station's full serial, each detector under the serial its downloads carry.
+        Assert.Equal(2, StationFixture.LogCount("SELECT COUNT(*) FROM USB WHERE SERIALSM = 'DS6K0000001' AND SERIALNO IN (SELECT SERIALNO FROM LOG_HEAD)"))
     End Sub
 
     <Fact> Public Sub F12CompactsTheLogDatabaseAndKeepsItsRecords()

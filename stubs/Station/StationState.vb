@@ -194,7 +194,7 @@ Public Class StationState
             Case "R0"
                 Return data & "," & NetModel
             Case "N1"
-                Return "DS" & If(m_Is6000, "6K", "05") & no.ToString("00000000") & "," & If(m_Is6000, "05630", "01200") & ",5A3C,MF" & no.ToString("000000")
+                Return "DS" & If(m_Is6000, "6K", "05") & no.ToString("0000000") & "," & If(m_Is6000, "05630", "01200") & ",5A3C,MF" & no.ToString("000000")
             Case "QA", "QB", "QC"
                 If op = "S" Then StartOp(cmd, f) Else CancelOp()
                 Return ACK
@@ -320,7 +320,7 @@ Public Class StationState
             {"CB", "0"}, {"CD", Format(Now.AddYears(2), "yy,MM,dd")}, {"CF", "030"}, {"CG", "090"}, {"CL", "030"},
             {"CO", "0"}, {"CP", "030"}, {"CX", "0"}, {"DC", "07"}, {"DE", "0"}, {"DF", "0"}, {"DH", "0"},
             {"EB", "0"}, {"EC", "0"}, {"EJ", "0"}, {"FB", "0"}, {"GW", "000,000,000,000"}, {"HD", "0"},
-            {"IP", "127,000,000,001"}, {"KL", "030"}, {"LA", "0,0,0,0,0,0,0,0,0,0,0,0,0,0,0"}, {"LC", "00030"},
+            {"IP", "127,000,000,002"}, {"KL", "030"}, {"LA", "0,0,0,0,0,0,0,0,0,0,0,0,0,0,0"}, {"LC", "00030"},
             {"MA", "00-00-5E-00-53-01"}, {"MD", "1"}, {"MP", "0,0000"}, {"PO", "00030"}, {"SN", "255,255,255,000"},
             {"SQ", "1"}, {"TB", "3F800000,3F800000"}, {"TO", "0000,0000"}, {"TS", "5,5"},
             {"XR", "0000," & "".PadRight(32) & ",000,000,000,000,+0900"}}
@@ -512,7 +512,7 @@ Public Class StationState
     End Function
 #End Region
 
-#Region "Network (127.0.0.1:49152)"
+#Region "Network (127.0.0.2:49152)"
     ''' <summary>STX 0000 cmd ETX cc EOT; the answer carries the data from offset 10.</summary>
     Public Function HandleNetwork(ByVal req As String) As String
         Tick()
@@ -554,8 +554,8 @@ Public Class StationState
             Dim cal As Boolean = res.Any(Function(r) r(0) <> "" AndAlso r(7) <> "*****")
             Dim line As Action(Of String, String) = Sub(lbl, v) sb.Append(lbl.PadRight(13)).Append(":"c).Append(vbTab).Append(v).Append(vbCrLf)
             line("MODEL", If(m_Is6000, "GX-6000", "CX-5"))
-            ' A CX-5 serial is read as 16 characters, so it keeps its padding.
-            line("SERIAL NO", If(m_Is6000, s.Det.Serial.Trim(), s.Det.Serial))
+            ' The serial as the detector holds it, padded as the download stores it (a CX-5 is cut to 16).
+            line("SERIAL NO", s.Det.Serial)
             line("STATION ID", sid)
             line("USER ID", "")
             line("DATE TIME", m_ResultTime(res).ToString("yyyy/MM/dd" & vbTab & "HH:mm:ss", Globalization.CultureInfo.InvariantCulture))
