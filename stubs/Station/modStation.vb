@@ -1,6 +1,7 @@
 ' Stands in for: the docking station hardware — the USB-serial link of the master cradle (one end
-' of a pty pair made by socat), the station's network port 127.0.0.2:49152 (a loopback address
-' not the PC's own; $BRAVANIA_IP gives another), and the FTDI driver's registry entry. The station itself (cradles and detectors) is in StationState.vb / Detector.vb.
+' of a pty pair made by socat), the station's network port 127.0.0.2:49152 (a loopback address not
+' the PC's own; $BRAVANIA_IP gives another), and the FTDI driver's registry entry. The station
+' itself (cradles and detectors) is in StationState.vb / Detector.vb.
 '   mono Station.exe <pty path> 6000|5 [slots]   run the station (BRAVANIA-6000 or BRAVANIA-5)
 '   mono Station.exe --register <port path>      write the FTDIBUS registry entry naming the port
 '   mono Station.exe --unregister                remove it again
