@@ -103,21 +103,26 @@ Partial Public Class Detector
         For ch As Integer = 0 To Count - 1
             Dim s As Sensor = m_Sensors(ch)
             If s Is Nothing Then Continue For
-            b.Add(CByte(If(sampling, &H42, &H2) + ch))
-            PutText(b, s.Name, 9)
-            b.Add(0)
-            PutWord(b, Code(s, s.FullScale))
-            PutWord(b, 1)
-            b.Add(CByte((UnitCode(s.Unit) << 4) Or s.Point))
-            For k As Integer = 0 To 3
-                PutWord(b, Code(s, s.Alarm(k)))
-            Next
+            PutChannel(b, If(sampling, &H42, &H2) + ch, s)
         Next
         b.Add(0)
         PutDate(b, start)
         b.Add(0)
         Return b
     End Function
+
+    ''' <summary>24-byte channel block: tag, name 9, 1 byte, full scale, digit, unit/decimals, four alarm words.</summary>
+    Private Shared Sub PutChannel(ByVal b As List(Of Byte), ByVal tag As Integer, ByVal s As Sensor)
+        b.Add(CByte(tag))
+        PutText(b, s.Name, 9)
+        b.Add(0)
+        PutWord(b, Code(s, s.FullScale))
+        PutWord(b, 1)
+        b.Add(CByte((UnitCode(s.Unit) << 4) Or s.Point))
+        For k As Integer = 0 To 3
+            PutWord(b, Code(s, s.Alarm(k)))
+        Next
+    End Sub
 
     Private Function StoredId(ByVal cmd As String) As String
         Dim v As String = ""

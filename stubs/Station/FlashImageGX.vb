@@ -1,7 +1,8 @@
 ' Stands in for: the GX-6000 flash areas of one gas event, in the layout DownloadLogs parses:
 ' the alarm trend (0x10000, area 0: header, then 720 records of 16 bytes from +0x180), the alarm
 ' events of that event (0x50000: header, 2 bytes, 70+ch code pairs, FF) and two snapshots
-' (0x30000, records of 0x100: header, 2 bytes, six value word + flag slots).
+' (0x30000, records of 0x100: header, 2 bytes, six value word + flag slots); the detector of
+' cradle 1 adds a leak-check snapshot (lunch break 2) and a benzene record (lunch break 4).
 Partial Public Class Detector
     Private Const ALARM_SP As Integer = &H10000
     Private Const ALARM_GAP As Integer = &H180
@@ -120,5 +121,45 @@ Partial Public Class Detector
             Put(img, SNAP_SP + n * SECTOR, b)
             n += 1
         Next
+        If m_Serial.Trim() = "GX6K1001" Then
+            Put(img, SNAP_SP + n * SECTOR, LeakRecord(n + 1))
+            Put(img, SNAP_SP + (n + 1) * SECTOR, BenzeneRecord(n + 2))
+        End If
     End Sub
+
+    ''' <summary>
+    ''' Leak check in PEAK mode (lunch break 2): the download reads only slots 1 and 4, here H2S
+    ''' 3.6 ppm and CO 42 ppm; the other slots FF FF.
+    ''' </summary>
+    Private Function LeakRecord(ByVal logNo As Integer) As List(Of Byte)
+        Dim b As List(Of Byte) = EventHeader(logNo, AlarmTime.AddMinutes(20))
+        b(b.Count - 1) = 2
+        b.Add(0) : b.Add(0)
+        For ch As Integer = 0 To 5
+            Select Case ch
+                Case 0 : PutWord(b, Code(m_Sensors(0), 3.6))
+                Case 3 : PutWord(b, Code(m_Sensors(3), 42))
+                Case Else : b.Add(&HFF) : b.Add(&HFF)
+            End Select
+            b.Add(0)
+        Next
+        Return b
+    End Function
+
+    ''' <summary>
+    ''' Benzene record (lunch break 4 = value): a header with the one channel block of a benzene
+    ''' sensor in place 5 (C6H6, 0-10.00 ppm), 2 bytes, its value word 0.42 ppm and flag in slot 1.
+    ''' </summary>
+    Private Function BenzeneRecord(ByVal logNo As Integer) As List(Of Byte)
+        Dim s As New Sensor With {.Name = "C6H6", .Unit = "ppm", .FullScale = 10, .Point = 2, .Alarm = {1, 2.5, 2.5, 0.5}}
+        Dim b As List(Of Byte) = EventHeader(logNo, AlarmTime.AddMinutes(25))
+        b.RemoveRange(60, b.Count - 68)
+        Dim blk As New List(Of Byte)
+        PutChannel(blk, &H2 + 4, s)
+        b.InsertRange(60, blk)
+        b(b.Count - 1) = 4
+        b.Add(0) : b.Add(0)
+        PutWord(b, Code(s, 0.42)) : b.Add(0)
+        Return b
+    End Function
 End Class
