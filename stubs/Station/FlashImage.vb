@@ -25,6 +25,7 @@ Partial Public Class Detector
         m_LogStart = Now.AddHours(-3)
         m_LogStart = m_LogStart.AddTicks(-(m_LogStart.Ticks Mod TimeSpan.TicksPerSecond))
         m_PowerOn.Add(m_LogStart.AddMinutes(-1))
+        If HasLeakAndBenzene Then m_PowerOn.Insert(0, m_LogStart.AddHours(-4))
     End Sub
 
     Private Sub AddHistory(ByVal kind As String, ByVal entries As List(Of String))

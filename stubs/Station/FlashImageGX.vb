@@ -2,7 +2,8 @@
 ' the alarm trend (0x10000, area 0: header, then 720 records of 16 bytes from +0x180), the alarm
 ' events of that event (0x50000: header, 2 bytes, 70+ch code pairs, FF) and two snapshots
 ' (0x30000, records of 0x100: header, 2 bytes, six value word + flag slots); the detector of
-' cradle 1 adds a leak-check snapshot (lunch break 2) and a benzene record (lunch break 4).
+' cradle 1 adds a leak-check snapshot (lunch break 2) and a benzene record (lunch break 4), taken
+' in a power session of their own before the logged one.
 Partial Public Class Detector
     Private Const ALARM_SP As Integer = &H10000
     Private Const ALARM_GAP As Integer = &H180
@@ -15,6 +16,12 @@ Partial Public Class Detector
     Private ReadOnly Property AlarmTime() As Date
         Get
             Return m_LogStart.AddMinutes(27)
+        End Get
+    End Property
+
+    Private ReadOnly Property HasLeakAndBenzene() As Boolean
+        Get
+            Return m_Is6000 AndAlso m_Serial.Trim() = "GX6K1001"
         End Get
     End Property
 
@@ -121,7 +128,7 @@ Partial Public Class Detector
             Put(img, SNAP_SP + n * SECTOR, b)
             n += 1
         Next
-        If m_Serial.Trim() = "GX6K1001" Then
+        If HasLeakAndBenzene Then
             Put(img, SNAP_SP + n * SECTOR, LeakRecord(n + 1))
             Put(img, SNAP_SP + (n + 1) * SECTOR, BenzeneRecord(n + 2))
         End If
@@ -132,7 +139,7 @@ Partial Public Class Detector
     ''' 3.6 ppm and CO 42 ppm; the other slots FF FF.
     ''' </summary>
     Private Function LeakRecord(ByVal logNo As Integer) As List(Of Byte)
-        Dim b As List(Of Byte) = EventHeader(logNo, AlarmTime.AddMinutes(20))
+        Dim b As List(Of Byte) = EventHeader(logNo, m_LogStart.AddMinutes(-210))
         b(b.Count - 1) = 2
         b.Add(0) : b.Add(0)
         For ch As Integer = 0 To 5
@@ -152,7 +159,7 @@ Partial Public Class Detector
     ''' </summary>
     Private Function BenzeneRecord(ByVal logNo As Integer) As List(Of Byte)
         Dim s As New Sensor With {.Name = "C6H6", .Unit = "ppm", .FullScale = 10, .Point = 2, .Alarm = {1, 2.5, 2.5, 0.5}}
-        Dim b As List(Of Byte) = EventHeader(logNo, AlarmTime.AddMinutes(25))
+        Dim b As List(Of Byte) = EventHeader(logNo, m_LogStart.AddMinutes(-200))
         b.RemoveRange(60, b.Count - 68)
         Dim blk As New List(Of Byte)
         PutChannel(blk, &H2 + 4, s)
