@@ -224,7 +224,7 @@ Partial Public Class frmMain
                     End If
                 Next
 
-                logstr = g_ClsAppMessage.GetMessage("Message103")
+                logstr = g_ClsAppMessage.GetMessage("Message104")
 
             ElseIf Status = EnumStatus.CALIBRATION Then
                 g_Cradles(0).CancelCalibration()
@@ -239,7 +239,7 @@ Partial Public Class frmMain
                     End If
                 Next
 
-                logstr = g_ClsAppMessage.GetMessage("Message104")
+                logstr = g_ClsAppMessage.GetMessage("Message102")
 
             ElseIf Status = EnumStatus.ALARMCHECK Then
                 g_Cradles(0).CancelAlarmCheck()

@@ -3,9 +3,11 @@
 #  (a) socat makes a pseudo-terminal pair with stable links:
 #        /tmp/ttyBRAVANIA          the program's end (the "COM port")
 #        /tmp/ttyBRAVANIA-station  the simulator's end
-#  (b) writes the registry entry the FTDI driver would make (Mono's registry files):
+#  (b) links a Windows port name, COM3, to the program's end in the folder the program runs in
+#      ($BRAVANIA_COMDIR, else the current folder), and writes the registry entry the FTDI driver
+#      would make (Mono's registry files):
 #        HKLM\SYSTEM\CurrentControlSet\Enum\FTDIBUS\VID_0403+PID_6001+BRAV0001A\0000\Device Parameters
-#        PortName = /tmp/ttyBRAVANIA
+#        PortName = COM3
 #  (c) runs the simulator (stubs/Station) on the other end, a BRAVANIA-6000 (default) or BRAVANIA-5.
 # Runs in the foreground; on exit (or INT/TERM) it stops both and removes the entry again.
 # Usage: stubs/station.sh [6000|5] [cradles]
@@ -17,6 +19,7 @@ KIND="${1:-6000}"
 SLOTS="${2:-3}"
 PORT="${BRAVANIA_PORT:-/tmp/ttyBRAVANIA}"
 SIMPORT="$PORT-station"
+COM="${BRAVANIA_COMDIR:-$PWD}/COM3"
 SHIM="$HERE/ptyshim/ptyshim.so"
 STATION="$HERE/Station/bin/Station.exe"
 
@@ -32,7 +35,7 @@ cleanup() {
     [ -n "$SOCAT_PID" ] && kill "$SOCAT_PID" 2>/dev/null
     wait 2>/dev/null
     mono "$STATION" --unregister >/dev/null 2>&1
-    rm -f "$PORT" "$SIMPORT" "$SIMPORT.ctl"
+    rm -f "$PORT" "$SIMPORT" "$SIMPORT.ctl" "$COM"
 }
 trap cleanup EXIT
 trap 'exit 0' INT TERM
@@ -43,7 +46,8 @@ SOCAT_PID=$!
 for i in $(seq 50); do [ -e "$PORT" ] && [ -e "$SIMPORT" ] && break; sleep 0.1; done
 [ -e "$PORT" ] || { echo "station.sh: socat made no pty" >&2; exit 1; }
 
-mono "$STATION" --register "$PORT" || exit 1
+ln -sfn "$PORT" "$COM"
+mono "$STATION" --register COM3 || exit 1
 mono "$STATION" "$SIMPORT" "$KIND" "$SLOTS" &
 SIM_PID=$!
 wait "$SIM_PID"

@@ -87,14 +87,17 @@ Namespace Jet
         ' "SELECT .. UNION SELECT .. ORDER BY X" -> "SELECT * FROM (SELECT .. UNION SELECT ..) ORDER BY X".
         ' Jet sorts a compound SELECT by its output column names; SQLite resolves the terms against
         ' each member's tables and fails when a name there is qualified (QD.SERIALNO) or ambiguous.
+        ' SQLite types the columns of such a subquery by its last member, Jet by its first: the
+        ' first member is added again with no rows at the end (TEXT stays text, as Jet returns it).
         Private Shared Function WrapUnionOrderBy(ByVal toks As List(Of Tok), ByVal sqlText As String) As String
-            Dim depth As Integer = 0, hasUnion As Boolean = False, orderAt As Integer = -1
+            Dim depth As Integer = 0, hasUnion As Boolean = False, orderAt As Integer = -1, firstUnion As Integer = -1
             For i As Integer = 0 To toks.Count - 1
                 Dim t As Tok = toks(i)
                 If t.Drop Then Continue For
                 If t.Kind = TokKind.Punct AndAlso t.Text = "(" Then depth += 1
                 If t.Kind = TokKind.Punct AndAlso t.Text = ")" Then depth -= 1
                 If depth <> 0 Then Continue For
+                If IsWord(t, "UNION") AndAlso Not hasUnion Then firstUnion = i
                 If IsWord(t, "UNION") Then hasUnion = True : orderAt = -1
                 If hasUnion AndAlso IsWord(t, "ORDER") Then
                     Dim nx As Integer = NextSig(toks, i)
@@ -102,10 +105,11 @@ Namespace Jet
                 End If
             Next
             If orderAt < 0 Then Return sqlText
-            Dim inner As New StringBuilder(), order As New StringBuilder()
+            Dim inner As New StringBuilder(), order As New StringBuilder(), first As New StringBuilder()
             For i As Integer = 0 To toks.Count - 1
                 Dim t As Tok = toks(i)
                 If t.Drop Then Continue For
+                If i < firstUnion Then first.Append(t.Text)
                 If i < orderAt Then inner.Append(t.Text) : Continue For
                 ' a qualified name X.Y in the ORDER BY becomes the output column name Y
                 Dim nx As Integer = NextSig(toks, i)
@@ -116,7 +120,7 @@ Namespace Jet
                 End If
                 order.Append(t.Text)
             Next
-            Return "SELECT * FROM (" & inner.ToString() & ") " & order.ToString()
+            Return "SELECT * FROM (" & inner.ToString() & " UNION ALL SELECT * FROM (" & first.ToString() & ") WHERE 0) " & order.ToString()
         End Function
 
         Private Shared Function TryMatchDate(ByVal m As Match, ByRef d As Date) As Boolean

@@ -3,7 +3,8 @@
 ' SELECT * FROM Win32_USBControllerDevice, with one object a device that the FTDI driver has left
 ' under HKLM\SYSTEM\CurrentControlSet\Enum\FTDIBUS\<device id>\<instance>. "Dependent" holds the
 ' device's object path as WMI writes it. A device counts as plugged in while the port its
-' Device Parameters\PortName names exists (on Linux the port is a device path).
+' Device Parameters\PortName names exists (on Linux a device path, or a link such as COM3 in the
+' current folder).
 Imports System.Collections
 Imports System.Collections.Generic
 Imports Microsoft.Win32
@@ -83,8 +84,7 @@ Namespace System.Management
             Using params As RegistryKey = device.OpenSubKey(instance & "\Device Parameters")
                 If params Is Nothing Then Return False
                 Dim port As String = CStr(params.GetValue("PortName", ""))
-                If port.StartsWith("/") Then Return IO.File.Exists(port)
-                Return port <> ""
+                Return port <> "" AndAlso IO.File.Exists(port)
             End Using
         End Function
     End Class

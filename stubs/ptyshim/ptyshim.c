@@ -5,6 +5,8 @@
  * when the kernel refuses them, so SerialPort Open/Write/Read work on a pty.
  * A pty also drops the parity bit (PARENB) from its settings, and glibc's tcsetattr then
  * reports EINVAL; such a call is retried without parity (the bytes on a pty carry none).
+ * It also stands in for the gdi32 calls of the trend window's zoom box (frmTrend.vb, mapped here by
+ * src/app.config): SetROP2, GetStockObject, SelectObject and Rectangle draw nothing and report success.
  * Build: cc -shared -fPIC -O2 -o ptyshim.so ptyshim.c -ldl */
 #define _GNU_SOURCE
 #include <dlfcn.h>
@@ -68,3 +70,8 @@ int tcsetattr(int fd, int act, const struct termios *t)
     t2.c_cflag &= ~(PARENB | PARODD | CMSPAR);
     return real_tcsetattr(fd, act, &t2);
 }
+
+int SetROP2(void *hdc, int mode) { return 1; }
+int GetStockObject(int obj) { return obj + 1; }
+int SelectObject(void *hdc, int obj) { return obj; }
+int Rectangle(void *hdc, int left, int top, int right, int bottom) { return 1; }
