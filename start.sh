@@ -28,7 +28,7 @@ fi
 lpstat -p PDF >/dev/null 2>&1 || lpadmin -p PDF -v cups-pdf:/ -E -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null
 lpoptions -d PDF >/dev/null
 
-BRAVANIA_COMDIR="$ROOT/bin" bash stubs/station.sh "${1:-6000}" "${2:-3}" & PIDS+=($!)
+bash stubs/station.sh "${1:-6000}" "${2:-3}" & PIDS+=($!)
 for i in $(seq 100); do [ -e /tmp/ttyBRAVANIA ] && break; sleep 0.1; done
 
 cd bin

@@ -4,7 +4,7 @@
 #        /tmp/ttyBRAVANIA          the program's end (the "COM port")
 #        /tmp/ttyBRAVANIA-station  the simulator's end
 #  (b) links a Windows port name, COM3, to the program's end in the folder the program runs in
-#      ($BRAVANIA_COMDIR, else the current folder), and writes the registry entry the FTDI driver
+#      ($BRAVANIA_COMDIR, else bin/ where start.sh runs it), and writes the registry entry the FTDI driver
 #      would make (Mono's registry files):
 #        HKLM\SYSTEM\CurrentControlSet\Enum\FTDIBUS\VID_0403+PID_6001+BRAV0001A\0000\Device Parameters
 #        PortName = COM3
@@ -19,7 +19,7 @@ KIND="${1:-6000}"
 SLOTS="${2:-3}"
 PORT="${BRAVANIA_PORT:-/tmp/ttyBRAVANIA}"
 SIMPORT="$PORT-station"
-COM="${BRAVANIA_COMDIR:-$PWD}/COM3"
+COM="${BRAVANIA_COMDIR:-$HERE/../bin}/COM3"
 SHIM="$HERE/ptyshim/ptyshim.so"
 STATION="$HERE/Station/bin/Station.exe"
 

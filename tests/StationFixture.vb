@@ -30,6 +30,8 @@ Public Class StationFixture
         info.UseShellExecute = False
         info.EnvironmentVariables("BRAVANIA_PORT") = Port
         info.EnvironmentVariables("BRAVANIA_IP") = IP
+        ' The port is named COM3, a link in the folder the program (here the runner) runs in.
+        info.EnvironmentVariables("BRAVANIA_COMDIR") = Environment.CurrentDirectory
         m_Station = Process.Start(info)
         Assert.True(WaitFor(Function() File.Exists(Port), 30), "the simulator did not start")
         ' The station downloads each detector that docks (its "download at docking" setting).
