@@ -28,7 +28,7 @@ Public Class ResultsWindowTests
 End Class
 
 <Collection("Station")>
-Public Class TrendAndCancelTests
+Public Class TrendTests
     Private ReadOnly m_Station As StationFixture
     Private m_Boxes As Integer
 
@@ -84,6 +84,21 @@ Public Class TrendAndCancelTests
             timer.Stop()
             frm.Close()
         End Try
+    End Sub
+End Class
+
+''' <summary>The cancels run on a station and main window of their own, apart from the other station jobs.</summary>
+<CollectionDefinition("Cancel")>
+Public Class CancelCollection
+    Implements ICollectionFixture(Of StationFixture)
+End Class
+
+<Collection("Cancel")>
+Public Class CancelTests
+    Private ReadOnly m_Station As StationFixture
+
+    Public Sub New(ByVal station As StationFixture)
+        m_Station = station
     End Sub
 
     <Theory>
