@@ -620,9 +620,9 @@ Public Class LogHeader
         ' because AndAlso then skips the index.
         If (Me.lvwSensor.Items.Count >= 5) AndAlso (Me.lvwSensor.Items(4).SubItems(1).Text = "WARN") Then Alarm = " !"
         m_frmCertificate.lblGas1.Text = buf & Alarm
-        ' Takes up to four characters after "(". For example "A(abcd)" gives "abcd", but "A(xy)"
-        ' gives "xy)", so the bracket is included for shorter texts.
-        MaxWork = Mid(buf, InStr(buf, "(") + 1, 4)
+        ' Takes up to four characters after "(", without the closing bracket. For example
+        ' "A(abcd)" gives "abcd" and "A(xy)" gives "xy".
+        MaxWork = Mid(buf, InStr(buf, "(") + 1, 4).TrimEnd(")"c)
         m_frmCertificate.lblGas1Range.Text = "*"
         ' "---" marks a missing reading and is printed as "*****".
         If Me.lvwSensor.Items(0).SubItems(1).Text <> "---" Then
@@ -656,7 +656,7 @@ Public Class LogHeader
             Alarm = ""
             If (Me.lvwSensor.Items.Count >= 5) AndAlso (Me.lvwSensor.Items(4).SubItems(2).Text = "WARN") Then Alarm = " !"
             m_frmCertificate.lblGas2.Text = buf & Alarm
-            MaxWork = Mid(buf, InStr(buf, "(") + 1, 4)
+            MaxWork = Mid(buf, InStr(buf, "(") + 1, 4).TrimEnd(")"c)
             If Me.lvwSensor.Items(0).SubItems(2).Text <> "---" Then
                 m_frmCertificate.lblGas2Cons.Text = Me.lvwSensor.Items(0).SubItems(2).Text & " " & MaxWork
             Else
@@ -689,7 +689,7 @@ Public Class LogHeader
             Alarm = ""
             If (Me.lvwSensor.Items.Count >= 5) AndAlso (Me.lvwSensor.Items(4).SubItems(3).Text = "WARN") Then Alarm = " !"
             m_frmCertificate.lblGas3.Text = buf & Alarm
-            MaxWork = Mid(buf, InStr(buf, "(") + 1, 4)
+            MaxWork = Mid(buf, InStr(buf, "(") + 1, 4).TrimEnd(")"c)
             If Me.lvwSensor.Items(0).SubItems(3).Text <> "---" Then
                 m_frmCertificate.lblGas3Cons.Text = Me.lvwSensor.Items(0).SubItems(3).Text & " " & MaxWork
             Else
@@ -722,7 +722,7 @@ Public Class LogHeader
             Alarm = ""
             If (Me.lvwSensor.Items.Count >= 5) AndAlso (Me.lvwSensor.Items(4).SubItems(4).Text = "WARN") Then Alarm = " !"
             m_frmCertificate.lblGas4.Text = buf & Alarm
-            MaxWork = Mid(buf, InStr(buf, "(") + 1, 4)
+            MaxWork = Mid(buf, InStr(buf, "(") + 1, 4).TrimEnd(")"c)
             If Me.lvwSensor.Items(0).SubItems(4).Text <> "---" Then
                 m_frmCertificate.lblGas4Cons.Text = Me.lvwSensor.Items(0).SubItems(4).Text & " " & MaxWork
             Else
@@ -755,7 +755,7 @@ Public Class LogHeader
             Alarm = ""
             If (Me.lvwSensor.Items.Count >= 5) AndAlso (Me.lvwSensor.Items(4).SubItems(5).Text = "WARN") Then Alarm = " !"
             m_frmCertificate.lblGas5.Text = buf & Alarm
-            MaxWork = Mid(buf, InStr(buf, "(") + 1, 4)
+            MaxWork = Mid(buf, InStr(buf, "(") + 1, 4).TrimEnd(")"c)
             If Me.lvwSensor.Items(0).SubItems(5).Text <> "---" Then
                 m_frmCertificate.lblGas5Cons.Text = Me.lvwSensor.Items(0).SubItems(5).Text & " " & MaxWork
             Else
@@ -788,7 +788,7 @@ Public Class LogHeader
             Alarm = ""
             If (Me.lvwSensor.Items.Count >= 5) AndAlso (Me.lvwSensor.Items(4).SubItems(6).Text = "WARN") Then Alarm = " !"
             m_frmCertificate.lblGas6.Text = buf & Alarm
-            MaxWork = Mid(buf, InStr(buf, "(") + 1, 4)
+            MaxWork = Mid(buf, InStr(buf, "(") + 1, 4).TrimEnd(")"c)
             If Me.lvwSensor.Items(0).SubItems(6).Text <> "---" Then
                 m_frmCertificate.lblGas6Cons.Text = Me.lvwSensor.Items(0).SubItems(6).Text & " " & MaxWork
             Else
@@ -1025,7 +1025,8 @@ Public Class LogHeader
             pd.DefaultPageSettings.Landscape = False
 
             ' The UI culture is set before Print because Certificate_Print draws during that call.
-            ' It is reset to en-US afterwards, whatever the culture was before.
+            ' The culture it had is put back afterwards.
+            Dim oldUICulture As CultureInfo = System.Threading.Thread.CurrentThread.CurrentUICulture
             If m_frmCertificate.rdoEng.Checked Then
                 System.Threading.Thread.CurrentThread.CurrentUICulture = New CultureInfo("en-US")
             Else
@@ -1038,7 +1039,7 @@ Public Class LogHeader
                 pd.Print()
             Catch ex As Win32Exception
             End Try
-            System.Threading.Thread.CurrentThread.CurrentUICulture = New CultureInfo("en-US")
+            System.Threading.Thread.CurrentThread.CurrentUICulture = oldUICulture
 
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbNewLine & ex.StackTrace)

@@ -329,13 +329,12 @@ Public Class Setting
 
         'If ini file does not exist then create Ini file
         If File.Exists(m_IniFileName) = False Then
-            ' On first run the defaults are set and written, and the function returns 0 without
-            ' filling the cylinder table, the adsorbed gas slots or the notice values.
+            ' On first run the defaults are set and written, then read back as on any later start.
             MakeIniFile()
             If File.Exists(CylinderListFilename) = False Then MakeCylinderListFile()
             If File.Exists(strPath) = False Then MakeBRAVANIACurrentFile(strPath)
 
-            Return 0
+            Return ReadSetting()
         Else
             iniFile = New IniFile
 
@@ -570,11 +569,8 @@ Public Class Setting
             '-----------------------------------------------------------------------------------------------------------------
 
             Try
-                ' On this path the function returns before reading the adsorbed gas file and the
-                ' notice values from Current.bravania.
                 If Not File.Exists(CylinderListFilename) Then
                     MakeCylinderListFile()
-                    Return 0
                 End If
 
                 '----------------------------------------------------------------------------------DELETE CYLINDERLIST---------------------------------------------------------------

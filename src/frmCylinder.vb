@@ -170,9 +170,8 @@ Partial Public Class frmCylinder
 
             Dim rtn_code As Integer
             rtn_code = UpdateBRAVANIA()
-            ' This overwrites the UpdateBRAVANIA result, so only the ExpiredDateWrite return code
-            ' decides whether an error is logged and shown.
-            rtn_code = g_Cradles(0).ExpiredDateWrite(g_Setting.CylinderExpiration)
+            Dim rtn_exp As Integer = g_Cradles(0).ExpiredDateWrite(g_Setting.CylinderExpiration)
+            If rtn_code = 0 Then rtn_code = rtn_exp
             If rtn_code <> 0 Then 'エラーチェック
                 msg = g_ClsStringHandler.FormatMessage( _
                         g_ClsAppMessage.GetMessage("Message573"), CStr(g_Cradles(0).SlaveNo), "", "")

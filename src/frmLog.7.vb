@@ -174,8 +174,8 @@ Partial Public Class frmLog
             End If
 
         Catch excep As Exception
-            ' The return value is never assigned on this path, so it stays at the Integer default
-            ' of 0 and the caller reads an error as "failed".
+            ' -1 is no result, as for an unrecognised judge text.
+            SimpleJudge = -1
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, excep.Message & vbCrLf & excep.StackTrace)
         Finally
             If Not dbConnect Is Nothing Then

@@ -97,6 +97,7 @@ Partial Public Class frmMain
                     'データ更新（ポート情報テーブル）
                     Dim iRetry As Integer
 
+                    g_Cradles(K).Device.err = 0
                     iRetry = g_Cradles(K).Device.LastCalibrationRead
 
                     ' A nonzero return from the last-date read flags error -5, but the results
@@ -263,6 +264,7 @@ Partial Public Class frmMain
                         '*********************************************************************************
                         Dim iRetry As Integer
 
+                        g_Cradles(K).Device.err = 0
                         iRetry = g_Cradles(K).Device.LastCalibrationRead
 
                         If iRetry <> 0 Then
@@ -287,6 +289,7 @@ Partial Public Class frmMain
                     '*********************************************************************************
                     Dim iRetry1 As Integer
 
+                    g_Cradles(K).Device.err = 0
                     iRetry1 = g_Cradles(K).Device.LastBumpRead
 
                     If iRetry1 <> 0 Then
@@ -526,10 +529,8 @@ Partial Public Class frmMain
             _offset = IIf(g_Cradles(0).H2Disp, 1, 0)
         End If
 
-        ' err restarts at 0 for every call, so the caller's -5 from a failed last-date read is
-        ' replaced by the sensor judges below. Only the first nonzero Judge2err result per
-        ' device is kept.
-        g_Cradles(i).Device.err = 0
+        ' The caller clears err before its last-date read, so a -5 from that read is kept. Only
+        ' the first nonzero error per device is kept.
         For j = 1 To dev.SensorCmdCount + _offset
 
             If g_Cradles(i).Device.SensorType.Read.Type(j - 1) <> 16 Then

@@ -557,6 +557,7 @@ Partial Public Class frmMain
             ' separator is empty before the first ID and a comma after it, so the list never
             ' starts with a comma.
             Dim TempSerialNo As String = ""   ' string holding temp serial no
+            Dim TempSerials As New List(Of String)   ' every selected serial, for the test history
             Dim TempDelete As String = ""     ' string holding concatenate id for delete
             Dim TempSeperator As String = ""  ' comma seperator for query
 
@@ -570,6 +571,7 @@ Partial Public Class frmMain
 
                     ' Get serial no to delete from camplist
                     TempSerialNo = LVI.SubItems(Me.chdSerialNo.Index).Text
+                    TempSerials.Add(TempSerialNo)
 
                     ' If the device is connected then don't let user delete.
                     If g_Cradles.DeviceBySerialNo(TempSerialNo) IsNot Nothing Then
@@ -644,8 +646,10 @@ Partial Public Class frmMain
             ' Delete from test history
             SQL = "DELETE"
             SQL += " FROM CLATESTHIST"
-            SQL += " WHERE SERIALNO = '" + TempSerialNo.Replace("'", "''") + "'"
-            Conn.ExecuteSql(SQL)
+            SQL += " WHERE SERIALNO = ?"
+            For Each TempSerialNo In TempSerials
+                Conn.ExecuteSql(SQL, TempSerialNo)
+            Next
 
             Conn.CommitTrans()
 

@@ -120,9 +120,8 @@ Public Module mdlSMUSBVIEW
                             Case "SERIAL NO    :"
                                 Sno = sValue(1)
                                 If Trim(Md) = "CX-5" Then
-                                    ' A CX-5 serial is cut to 16 characters. A shorter one throws,
-                                    ' and the Catch below stops reading the rest of the file.
-                                    Sno = Sno.Substring(0, 16)
+                                    ' A CX-5 serial is cut to 16 characters; a shorter one passes unchanged.
+                                    Sno = Mid(Sno, 1, 16)
                                 End If
 
                             Case "STATION ID   :"
