@@ -99,6 +99,14 @@ Public Class ViewerTests
         Return log
     End Function
 
+    ''' <summary>Waits for standby and returns from a results window left by a station job, as the user does.</summary>
+    Private Sub Standby()
+        m_Station.WaitForStandby()
+        For Each result As frmStatus In g_MainForm.OwnedForms.OfType(Of frmStatus).ToList()
+            Ctl(Of Button)(result, "btnOK").PerformClick()
+        Next
+    End Sub
+
     Private Shared Function SystemCount(ByVal sql As String) As Integer
         Dim con As New General.OleDbCon(g_SysDataLocation, "", 1000, 10)
         Try
@@ -203,7 +211,7 @@ Public Class ViewerTests
     End Sub
 
     <Fact> Public Sub SavedCylinderIsStoredAndWrittenToTheStationAndAnEmptyNameIsRefused()
-        m_Station.WaitForStandby()
+        Standby()
         Dim refused As Boolean
         Answer(Sub(f)
                    Dim list As ListView = Ctl(Of ListView)(f, "lvwCylinder")
@@ -213,7 +221,7 @@ Public Class ViewerTests
                Sub(f)
                    Ctl(Of TextBox)(f, "txtName").Text = ""
                    Ctl(Of Button)(f, "btnOK").PerformClick()
-                   refused = f.Visible
+                   refused = (f.DialogResult = DialogResult.None)
                    Ctl(Of TextBox)(f, "txtName").Text = "TEST CYL"
                    Dim grid As DataGridView = Ctl(Of DataGridView)(f, "dgvGas")
                    grid.Rows(0).Cells(0).Value = "CO"
@@ -231,7 +239,7 @@ Public Class ViewerTests
     End Sub
 
     <Fact> Public Sub ChangedStationSettingIsWrittenToTheStationAndReadBack()
-        m_Station.WaitForStandby()
+        Standby()
         Dim wanted As Integer
         Answer(Sub(f)
                    Dim nud As NumericUpDown = Ctl(Of NumericUpDown)(f, "nudBumpGas")
@@ -245,7 +253,7 @@ Public Class ViewerTests
     End Sub
 
     <Fact> Public Sub StationSettingsFileExportsAndImportsBack()
-        m_Station.WaitForStandby()
+        Standby()
         Dim file As String = NewFile(".bravania")
         Dim exported, imported As Decimal
         Answer(Sub(f)
