@@ -17,7 +17,7 @@ Partial Public Class frmDevice6000
     Private m_dgvSensorOrgStr
     '------------------------------------------------------------------------------------
 
-    Private Sub dgvSensor_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles dgvSensor.Validating
+    Private Sub dgvSensor_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
 
         '-------------------------------------------------------------------------------------------------------------
         Dim dgvCol As Short

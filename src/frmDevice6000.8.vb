@@ -14,6 +14,8 @@ Partial Public Class frmDevice6000
 
         Dim GX6000 As GX6000 = CType(g_Cradles.DeviceBySerialNo(Me.txtHeaderSerialNo.Text), GX6000)
 
+        ' Mono's grid clears its current cell when its handle is created (the tab first shown), where Windows keeps it.
+        If sender.CurrentCell Is Nothing Then Exit Sub
         If sender.CurrentCell.ColumnIndex = 0 Then                                              ' Gas Name
 
             mCol = Me.dgvSensor.CurrentCell.ColumnIndex

@@ -219,7 +219,7 @@ Partial Public Class frmDeviceCX5
     '   ユーザコントロールイベントプロシージャ群
     '**********************************************************************
     Private Sub dgvSensor_Validating(ByVal sender As Object, _
-                                 ByVal e As CancelEventArgs) Handles dgvSensor.Validating
+                                 ByVal e As CancelEventArgs)
         ' Skips the check while this handler is writing cells itself. Otherwise those writes would
         ' start it again.
         If m_DoNotExec = True Then Exit Sub
@@ -364,6 +364,8 @@ Partial Public Class frmDeviceCX5
     Private Sub dgvSensor_CurrentCellChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvSensor.CurrentCellChanged
         ' Column 0 is edited through cmbSensor, laid over the current cell. Its choices depend on
         ' the row: row 0 offers CO and row 1 offers O2. Any other row gets an empty list.
+        ' Mono's grid clears its current cell when its handle is created (the tab first shown), where Windows keeps it.
+        If sender.CurrentCell Is Nothing Then Exit Sub
         If sender.CurrentCell.ColumnIndex = 0 Then 'col = 0
             mCol = dgvSensor.CurrentCell.ColumnIndex
             mRow = dgvSensor.CurrentCell.RowIndex

@@ -208,6 +208,12 @@ Partial Public Class Detector
         For Each kv In d
             m_Store(kv.Key) = kv.Value
         Next
+        ' The station and user lists hold the current entries (first) and a few more names.
+        For i As Integer = 0 To 3
+            Dim idx As String = Hex(i).PadLeft(4, "0"c)
+            m_Store("XS:" & idx) = idx & "," & ("STATION-0" & (i + 1)).PadRight(16)
+            m_Store("XZ:" & idx) = idx & "," & ("USER-0" & (i + 1)).PadRight(16)
+        Next
     End Sub
 
     ''' <summary>GJ: 26-character records name(10) ',' fullscale(5) digit(5) unit(4) ','.</summary>
