@@ -404,10 +404,21 @@ Public Module mdlCalibrationStation
 	''' <summary>
 	''' Deletes the provisional device log (IDS TYPE = -1, written when the device was docked)
 	''' with this id and its PORT, PARAM, PARAM_CX5 and TABLE_DATA rows. Runs in the caller's
-	''' transaction. A device log that is not provisional is left alone.
+	''' transaction. A device log that is not provisional is left alone, and the docked device
+	''' that holds its id takes the next one from g_deviceID, so that the record the caller then
+	''' writes under the device's id gets an id of its own.
 	''' </summary>
 	Public Sub delKari(ByVal con As OleDbCon, ByVal id As Integer)
-		If con.ExecuteSql("DELETE FROM IDS WHERE ID = ? AND TYPE = -1", id) = 0 Then Exit Sub
+		If con.ExecuteSql("DELETE FROM IDS WHERE ID = ? AND TYPE = -1", id) = 0 Then
+			If CInt(con.SelectSqlScalar("SELECT COUNT(*) FROM IDS WHERE ID = ?", id)) = 0 Then Exit Sub
+			For i As Integer = 0 To g_Cradles.Count - 1
+				If g_Cradles(i).Device IsNot Nothing AndAlso g_Cradles(i).Device.ID = id Then
+					g_Cradles(i).Device.ID = g_deviceID
+					g_deviceID += 1
+				End If
+			Next
+			Exit Sub
+		End If
 		con.ExecuteSql("DELETE FROM PORT WHERE ID = ?", id)
 		con.ExecuteSql("DELETE FROM PARAM WHERE ID = ?", id)
 		con.ExecuteSql("DELETE FROM PARAM_CX5 WHERE ID = ?", id)
