@@ -86,6 +86,8 @@ Public Class DeviceForm
 
     ''' <summary>Opens the detector's form with Open (view) or Edit, as the list's menu does.</summary>
     Public Function Open(ByVal serial As String, ByVal edit As Boolean) As Form
+        ' A detector the station reports busy opens no form.
+        Assert.True(StationFixture.WaitFor(Function() Not g_MainForm.BusyState(Device(serial)), 60), "detector busy")
         SelectDevice(serial)
         Run(g_MainForm, If(edit, "mniEdit_Click", "lvwDevice_DoubleClick"))
         Dim frm As Form = g_MainForm.OwnedForms.FirstOrDefault(Function(f) f.Name.StartsWith("frmDevice") AndAlso Not f.IsDisposed)
