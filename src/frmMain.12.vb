@@ -195,12 +195,13 @@ Partial Public Class frmMain
                                         If g_Cradles(z).CradleStatus = BaseCradle.EnumBRAVANIAStatus.PCcontrol Then
 
                                             ' Cradles under PC control are only read for status
-                                            ' when no operation owns them. Download, ClearLogs and
+                                            ' when no operation owns them and no results window
+                                            ' (frmStatus) is open. Download, ClearLogs and
                                             ' GetParameter mark them Changed, and the three
                                             ' standby states are left alone.
                                             If g_Cradles(z).Device.Status = BaseDevice.EnumControl.GoOff Then
                                                 g_Cradles(z).Device.PowerOffWrite()
-                                                g_Cradles(z).Control = BaseCradle.EnumControl.Standby
+                                                g_Cradles(z).Device.Control = BaseDevice.EnumControl.Standby
                                                 g_Cradles(z).CradleStatus = BaseCradle.EnumBRAVANIAStatus.Standby
                                             ElseIf g_Cradles(z).Device.Status = BaseDevice.EnumControl.Download Then
                                                 g_Cradles(z).Changed = True
@@ -213,16 +214,9 @@ Partial Public Class frmMain
                                             ElseIf g_Cradles(z).Device.Status = BaseDevice.EnumControl.GetParameter Then
                                                 g_Cradles(z).Changed = True
                                             Else
-                                                ' This instance exists only to supply the type for
-                                                ' the owned-form lookup.
-                                                Dim StatusF As New frmStatus
                                                 Dim StatusFm As frmStatus = _
-                                                    CType(g_ClsOther.GetOwnedFormByType(Me, StatusF.GetType()), frmStatus)
+                                                    CType(g_ClsOther.GetOwnedFormByType(Me, GetType(frmStatus)), frmStatus)
                                                 If StatusFm Is Nothing Then
-                                                    'NA
-                                                Else
-                                                    StatusF.Dispose()
-                                                    StatusF = Nothing
                                                     StatusCheck(z)
                                                 End If
                                             End If

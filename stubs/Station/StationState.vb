@@ -495,6 +495,8 @@ Public Class StationState
             rep = g_Enc.GetBytes(Frame(head & "R,0000" & s.Pending.Cmd & "," & s.Pending.Op & "," & s.Pending.Text))
         End If
         s.LastReply = rep
+        ' A detector switched off (RO) no longer answers, so its cradle reports the slot empty until it docks again.
+        If s.Pending.Cmd = "RO" Then s.Det = Nothing : s.Status = ST_NODEVICE
         Return rep
     End Function
 
