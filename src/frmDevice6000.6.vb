@@ -95,6 +95,9 @@ Partial Public Class frmDevice6000
         m_IsModify = False
         m_IsModifyComment = False
         Me.Close()
+        ' Under Mono, Close validates every child control and the sensor grid refuses its unedited
+        ' text, so a form that Close left open is disposed here.
+        If Not Me.IsDisposed Then Me.Dispose()
     End Sub
 
     ''' <summary>
