@@ -153,6 +153,8 @@ Partial Public Class frmBRAVANIAConfig
             If g_MainForm.COMCheckControl(False) = False Then
                 msg = g_ClsAppMessage.GetMessage("Message576")
                 MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                ' A pause that was not granted is withdrawn, so the COM check does not stay stopped.
+                g_MainForm.COMCheckControl(True)
                 Exit Sub
             End If
             Try

@@ -354,6 +354,8 @@ Partial Public Class frmCylinder
                     msg = g_ClsAppMessage.GetMessage("Message576")
                     MessageBox.Show(msg, Application.ProductName, _
                                     MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                    ' A pause that was not granted is withdrawn, so the COM check does not stay stopped.
+                    g_MainForm.COMCheckControl(True)
                     Exit Sub
                 End If
                 blnRet = RecoverBRAVANIA()
@@ -606,6 +608,7 @@ Partial Public Class frmCylinder
                     msg = g_ClsAppMessage.GetMessage("Message576")
                     MessageBox.Show(msg, Application.ProductName, _
                                     MessageBoxButtons.OK, MessageBoxIcon.Hand)
+                    g_MainForm.COMCheckControl(True)
                     Return
                 End If
 

@@ -402,6 +402,8 @@ Partial Public Class frmDevice6000
                 ' with its changes.
                 Dim wMessage As String = g_ClsAppMessage.GetMessage("Message576") '自動実行中は実行できないメッセージを表示
                 MessageBox.Show(wMessage, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                ' A pause that was not granted is withdrawn, so the COM check does not stay stopped.
+                g_MainForm.COMCheckControl(True)
                 Exit Sub
             End If
 
