@@ -11,6 +11,8 @@ Public Class PollingTests
 
     <Fact> Public Sub NoticesADetectorTakenOutAndDownloadsItWhenPutBack()
         m_Station.WaitForStandby()
+        ' Taken out once the station reports the cradle under PC control again, as it does after the download.
+        Assert.True(StationFixture.WaitFor(Function() g_Cradles(1).CradleStatus = BaseCradle.EnumBRAVANIAStatus.PCcontrol, 15), "cradle 2 not under PC control")
         m_Station.Control("undock 2")
         Assert.True(StationFixture.WaitFor(Function() g_Cradles(1).Device Is Nothing, 15), "the detector taken out is still listed")
         PutBack()
