@@ -128,7 +128,13 @@ Public Class DeviceForm
     End Function
 End Class
 
-<Collection("Station")>
+' The GX-6000 forms run on a station of their own, apart from the other station jobs.
+<CollectionDefinition("DeviceForm")>
+Public Class DeviceFormCollection
+    Implements ICollectionFixture(Of StationFixture)
+End Class
+
+<Collection("DeviceForm")>
 Public Class DeviceFormTests
     Private ReadOnly m_Station As StationFixture
     Private ReadOnly m_Form As New DeviceForm
