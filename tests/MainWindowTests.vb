@@ -327,8 +327,13 @@ Public Class MainWindowTests
     End Sub
 End Class
 
-''' <summary>Exit ends the program's window, so it runs on the BRAVANIA-5 station, after its other test.</summary>
-<Collection("Station5")>
+' Exit ends the program's window, so it runs on a BRAVANIA-5 station of its own.
+<CollectionDefinition("Exit")>
+Public Class ExitCollection
+    Implements ICollectionFixture(Of Station5Fixture)
+End Class
+
+<Collection("Exit")>
 Public Class MainWindowExitTests
     Private ReadOnly m_Station As StationFixture
 
@@ -337,7 +342,6 @@ Public Class MainWindowExitTests
     End Sub
 
     <Fact> Public Sub ExitAsksAndTurnsThePcDisplayOff()
-        ' The station and its detectors are found first: the other test of the collection reads them after.
         m_Station.WaitForStation()
         Assert.True(StationFixture.WaitFor(Function() g_Cradles(0).isPCDisp, 60), "PC display never on")
         ' Cancel keeps the window.

@@ -109,6 +109,8 @@ Public Class CancelTests
         Dim lst As ListBox = CType(g_MainForm.Controls.Find("lstLog", True)(0), ListBox)
         lst.Items.Clear()
         m_Station.StartJob(job)
+        ' A job asked for while the station still ends a download may not start: it is asked for again.
+        If Not StationFixture.WaitFor(Function() g_MainForm.Status = running, 30) Then m_Station.StartJob(job)
         Assert.True(StationFixture.WaitFor(Function() g_MainForm.Status = running, 60), job & " did not start")
         ' Ctrl+Shift+Q cancels the running job.
         GetType(frmMain).GetMethod("frmMain_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _
