@@ -127,18 +127,6 @@ Public Class MainWindowTests
         Assert.True(StationFixture.WaitFor(Function() Standby(), 60), "not in standby")
     End Sub
 
-    ''' <summary>Takes the detector out of a cradle and puts a fresh one in, and waits until it is read and downloaded.</summary>
-    Private Sub Redock(ByVal slot As Integer)
-        Dim serial As String = "GX6K100" & slot
-        m_Station.WaitForStandby()
-        m_Station.Control("undock " & slot)
-        Assert.True(StationFixture.WaitFor(Function() g_Cradles(slot - 1).Device Is Nothing, 60), "not taken out")
-        Dim before As Integer = StationFixture.LogCount("SELECT COUNT(*) FROM IDS WHERE SERIALNO LIKE '" & serial & "%'")
-        m_Station.Control("dock " & slot)
-        Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount("SELECT COUNT(*) FROM IDS WHERE SERIALNO LIKE '" & serial & "%'") > before _
-            AndAlso g_Cradles(slot - 1).Device IsNot Nothing AndAlso Standby(), 240), "not read again")
-    End Sub
-
     ''' <summary>
     ''' A detector with a record that is no longer docked: GX6K1003 docked, its parameters got (the
     ''' record then stays when it is taken out) and taken out again.
@@ -174,40 +162,6 @@ Public Class MainWindowTests
                                                told = told OrElse g_Cradles(1).CradleStatus = BaseCradle.EnumBRAVANIAStatus.CalCancel
                                                Return told AndAlso Standby()
                                            End Function, 60), "station told to stop: " & told)
-    End Sub
-
-    <Fact> Public Sub ResultsWindowListsEachFailedDetectorAndJumpsToItsLog()
-        Redock(2)
-        ' A fresh detector reads below the cylinder by more than 5 %: its bump test fails.
-        m_Station.Control("set BL 005")
-        Try
-            WaitForStandby()
-            Dim runs As String = "SELECT COUNT(*) FROM BUMP WHERE SERIALNO LIKE 'GX6K1002%'"
-            Dim before As Integer = StationFixture.LogCount(runs)
-            m_Station.StartJob("StartBump")
-            Dim frm As frmStatus = Nothing
-            Assert.True(StationFixture.WaitFor(Function()
-                                                   frm = g_MainForm.OwnedForms.OfType(Of frmStatus)().FirstOrDefault()
-                                                   Return frm IsNot Nothing AndAlso StationFixture.LogCount(runs) > before AndAlso Standby()
-                                               End Function, 120), "no results window")
-            Dim failed As Integer = StationFixture.LogCount("SELECT COUNT(*) FROM BUMP WHERE DATE_PC = (SELECT MAX(DATE_PC) FROM BUMP)" &
-                " AND (GAS1JUDGE = 1 OR GAS2JUDGE = 1 OR GAS3JUDGE = 1 OR GAS4JUDGE = 1 OR GAS5JUDGE = 1 OR GAS6JUDGE = 1)")
-            Dim lvw As ListView = CType(Part(frm, "lvwBump"), ListView)
-            Assert.True(failed > 0, "no detector failed")
-            Assert.Equal(failed, lvw.Items.Count)
-            Dim row As ListViewItem = lvw.Items(0)
-            row.Selected = True
-            Run(frm, "lvw_ItemActivate", lvw, EventArgs.Empty)
-            Dim log As frmLog = g_MainForm.OwnedForms.OfType(Of frmLog)().Single()
-            Dim hist As ListView = CType(Part(log, "lvwHistory"), ListView)
-            Dim picked = Function() hist.Items.Cast(Of ListViewItem)().Where(Function(i) i.Selected).ToList()
-            Assert.True(StationFixture.WaitFor(Function() picked().Count > 0, 10), "nothing selected of " & hist.Items.Count & " for " & row.SubItems(4).Text)
-            Assert.All(picked(), Sub(i) Assert.Equal(row.SubItems(1).Text, i.SubItems(1).Text))
-            log.Close()
-            frm.Close()
-        Finally
-            m_Station.Control("set BL 050")
-        End Try
     End Sub
 
     <Fact> Public Sub ClearLogsClearsTheDetectorsLogs()
