@@ -8,15 +8,6 @@ Public Class SlipTests
         TestEnvironment.Prepare()
     End Sub
 
-    Private Shared Function SysCount(ByVal sql As String) As Integer
-        Dim con As New General.OleDbCon(g_SysDataLocation, "", 1000, 10)
-        Try
-            Return CInt(con.SelectSqlScalar(sql))
-        Finally
-            con.Disconnect()
-        End Try
-    End Function
-
     <Fact> Public Sub AFirstStartLoadsTheCylinderListAndNoticesOfTheFilesItMakes()
         Dim folder As String = Path.Combine(StartupDirectory, "first")
         Directory.CreateDirectory(folder)
@@ -30,7 +21,7 @@ Public Class SlipTests
             g_Setting.CylinderWillExpireNotice = 3
 
             Assert.Equal(0, first.ReadSetting())
-            Assert.True(SysCount("SELECT COUNT(*) FROM M_CYLINDER WHERE CYLINDERNO < 0") >= 8, missing)
+            Assert.True(StationFixture.LogCount("SELECT COUNT(*) FROM M_CYLINDER WHERE CYLINDERNO < 0", g_SysDataLocation) >= 8, missing)
             Assert.Equal(10, CInt(g_Setting.CylinderWillExpireNotice))
         Next
     End Sub

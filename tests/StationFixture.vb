@@ -85,9 +85,9 @@ Public Class StationFixture
             .Invoke(g_MainForm, New Object() {CInt(BaseCradle.EnumBRAVANIAStatus.Standby)})
     End Sub
 
-    ''' <summary>A number read from the log database.</summary>
-    Public Shared Function LogCount(ByVal sql As String) As Integer
-        Dim con As New General.OleDbCon(g_Setting.DataLocation, "", 1000, 10)
+    ''' <summary>A number read from the log database (or the one named).</summary>
+    Public Shared Function LogCount(ByVal sql As String, Optional ByVal database As String = Nothing) As Integer
+        Dim con As New General.OleDbCon(If(database, g_Setting.DataLocation), "", 1000, 10)
         Try
             Return CInt(con.SelectSqlScalar(sql))
         Finally

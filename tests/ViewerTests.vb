@@ -107,15 +107,6 @@ Public Class ViewerTests
         Next
     End Sub
 
-    Private Shared Function SystemCount(ByVal sql As String) As Integer
-        Dim con As New General.OleDbCon(g_SysDataLocation, "", 1000, 10)
-        Try
-            Return CInt(con.SelectSqlScalar(sql))
-        Finally
-            con.Disconnect()
-        End Try
-    End Function
-
     Private Shared Function NewFile(ByVal extension As String) As String
         Return Path.Combine(StartupDirectory, Guid.NewGuid().ToString("N") & extension)
     End Function
@@ -232,8 +223,8 @@ Public Class ViewerTests
                Sub(f) Ctl(Of Button)(f, "btnOK").PerformClick(), "Yes")
         Ctl(Of Button)(g_MainForm, "btnCylinders").PerformClick()
         Assert.True(refused, "a cylinder without a name was saved")
-        Assert.Equal(1, SystemCount("SELECT COUNT(*) FROM T_CYLINDER WHERE CYLINDERNO = 2 AND NAME = 'TEST CYL'"))
-        Assert.Equal(1, SystemCount("SELECT COUNT(*) FROM R_GAS WHERE CYLINDERNO = 2 AND SYMBOL = 'CO'"))
+        Assert.Equal(1, StationFixture.LogCount("SELECT COUNT(*) FROM T_CYLINDER WHERE CYLINDERNO = 2 AND NAME = 'TEST CYL'", g_SysDataLocation))
+        Assert.Equal(1, StationFixture.LogCount("SELECT COUNT(*) FROM R_GAS WHERE CYLINDERNO = 2 AND SYMBOL = 'CO'", g_SysDataLocation))
         Assert.Equal(0, CInt(Internal(g_Cradles(0), "InletRead", 2)))
         Assert.Equal("CO", Trim(Internal(g_Cradles(0), "InletData", 2).GI(0).Name))
     End Sub
