@@ -73,15 +73,6 @@ Public Class SlipTests
         header.Dispose()
     End Sub
 
-    ''' <summary>Answers the password dialog (user, no password) and confirms the delete, as the user does.</summary>
-    Private Shared Sub AnswerDialogs(ByVal done As Threading.ManualResetEvent)
-        Do Until done.WaitOne(300)
-            For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                If f.Modal Then f.BeginInvoke(Sub() f.DialogResult = DialogResult.OK)
-            Next
-        Loop
-    End Sub
-
     <Fact> Public Sub DeletingTwoDevicesDeletesTheTestHistoryOfBoth()
         Dim main As New frmMain With {.Status = frmMain.EnumStatus.STANDBY}
         Dim devices As ListView = CType(main.Controls.Find("lvwDevice", True)(0), ListView)
@@ -96,7 +87,7 @@ Public Class SlipTests
         Next
         con.Disconnect()
         Dim done As New Threading.ManualResetEvent(False)
-        Dim answer As New Threading.Thread(Sub() AnswerDialogs(done))
+        Dim answer As New Threading.Thread(Sub() StationFixture.AnswerDialogs(done))
         answer.Start()
 
         GetType(frmMain).GetMethod("DeleteDevice", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, Nothing)
