@@ -25,6 +25,42 @@ Public Class ResultsWindowTests
             con.Disconnect()
         End Try
     End Sub
+
+    <Fact> Public Sub ItsRowOpensTheLogOnThatRecord()
+        Dim con As New General.OleDbCon(g_Setting.DataLocation, "", 1000, 10)
+        ' A failed bump test as the station stores it: padded serial number, its log head of type 3.
+        Dim serial As String = "GX6K9001".PadRight(20)
+        con.ExecuteSql("INSERT INTO LOG_HEAD (SEQNO, SERIALNO, TYPES, MODEL, DATES) VALUES (9001, ?, 3, 'GX-6000', ?)", serial, #12/1/2098 9:00:00 AM#)
+        con.ExecuteSql("INSERT INTO BUMP (SEQNO, RELNO, CRADLE, SERIALNO, USERID, STATIONID, DATES, DATE_PC, PROCESS_ERR, GAS1NAME, GAS1FULL, GAS1POINT, GAS1UNIT, GAS1JUDGE) " &
+                       "VALUES (9001, 9001, ?, ?, ?, ?, ?, ?, 0, ?, 25, 1, ?, 1)", "DS6K00000001", serial, "USER-09", "STATION-09", #12/1/2098 10:00:00 AM#, #12/1/2098 10:00:00 AM#, "H2S", "ppm")
+        Try
+            If g_MainForm Is Nothing Then g_MainForm = New frmMain
+            Dim frm As New frmStatus
+            frm.RefreshResult(0)
+            Dim lvw As ListView = CType(frm.Controls.Find("lvwBump", True)(0), ListView)
+            ' The list keeps a selection once it has its window, as on the shown results window.
+            Assert.NotEqual(IntPtr.Zero, lvw.Handle)
+            lvw.Items(0).Selected = True
+            ' An error box is answered, so that a fault fails the test rather than waiting.
+            Dim done As New Threading.ManualResetEvent(False)
+            Dim answer As New Threading.Thread(Sub() StationFixture.AnswerDialogs(done))
+            answer.Start()
+            GetType(ListView).GetMethod("OnItemActivate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lvw, {EventArgs.Empty})
+            done.Set()
+            answer.Join()
+            Dim log As frmLog = g_MainForm.OwnedForms.OfType(Of frmLog).First()
+            Assert.Equal(g_ClsAppMessage.GetMessage("String064") & "\2098/12", CType(log.Controls.Find("tvwHistory", True)(0), TreeView).SelectedNode.FullPath)
+            ' A bump test row shows its record in the header and then gives up its selection, as a click on it does.
+            Assert.Equal(serial, log.Controls.Find("txtSerialNo", True)(0).Text)
+            Assert.Equal(#12/1/2098 10:00:00 AM#, CDate(log.Controls.Find("txtDateTime", True)(0).Text))
+            log.Close()
+            frm.Dispose()
+        Finally
+            con.ExecuteSql("DELETE FROM BUMP WHERE SEQNO = 9001")
+            con.ExecuteSql("DELETE FROM LOG_HEAD WHERE SEQNO = 9001")
+            con.Disconnect()
+        End Try
+    End Sub
 End Class
 
 <Collection("Station")>
