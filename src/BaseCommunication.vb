@@ -807,6 +807,8 @@ Public MustInherit Class BaseCommunication
       End If
 
     Catch ex As Threading.ThreadAbortException
+      ' A thread stopped while it waits for a reply frees the port for the next exchange.
+      m_sendOK = True
       Return 0
     Catch ex As UnauthorizedAccessException
       g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
