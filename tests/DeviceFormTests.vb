@@ -144,7 +144,7 @@ Public Class DeviceFormTests
         m_Station.WaitForStandby()
     End Sub
 
-    <Fact(Skip:="Open: Get parameters of GX6K1001 (the detector with the leak and benzene records) does not end in the merged suite")> Public Sub ViewsEveryTabOfAGx6000AndClosesWithCancelAndX()
+    <Fact> Public Sub ViewsEveryTabOfAGx6000AndClosesWithCancelAndX()
         Try
             m_Form.GetParameters("GX6K1001")
             m_Form.ViewEveryTabAndClose("GX6K1001", True)

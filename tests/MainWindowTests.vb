@@ -150,7 +150,7 @@ Public Class MainWindowTests
     End Function
 #End Region
 
-    <Fact(Skip:="Open: in the merged suite an earlier test of the class leaves other than two detectors docked (passes on its own)")> Public Sub CancelTellsTheStationToStopAndReturnsToStandby()
+    <Fact> Public Sub CancelTellsTheStationToStopAndReturnsToStandby()
         WaitForStandby()
         m_Station.StartJob("StartCalibration")
         Assert.True(StationFixture.WaitFor(Function() g_MainForm.Status = frmMain.EnumStatus.CALIBRATION _
@@ -164,7 +164,7 @@ Public Class MainWindowTests
                                            End Function, 60), "station told to stop: " & told)
     End Sub
 
-    <Fact(Skip:="Open: in the merged suite the station of this class does not show its two detectors docked (passes on its own)")> Public Sub ClearLogsClearsTheDetectorsLogs()
+    <Fact> Public Sub ClearLogsClearsTheDetectorsLogs()
         WaitForStandby()
         Dim done As String = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message667"), "GX6K1001", "", "")
         Dim lst As ListBox = CType(Part(g_MainForm, "lstLog"), ListBox)
@@ -175,7 +175,7 @@ Public Class MainWindowTests
         Assert.True(StationFixture.WaitFor(Function() lst.Items.Cast(Of Object)().Count(Function(i) CStr(i).EndsWith(done)) > before AndAlso Standby(), 90), "clearing did not end")
     End Sub
 
-    <Fact(Skip:="Open: in the merged suite the station of this class does not show its two detectors docked (passes on its own)")> Public Sub GetParametersRefillsTheDetectorsParameters()
+    <Fact> Public Sub GetParametersRefillsTheDetectorsParameters()
         WaitForStandby()
         Dim sql As String = "SELECT COUNT(*) FROM PARAM WHERE ID IN (SELECT ID FROM IDS WHERE SERIALNO LIKE 'GX6K1001%')"
         StationFixture.LogCount("DELETE FROM PARAM WHERE ID IN (SELECT ID FROM IDS WHERE SERIALNO LIKE 'GX6K1001%')")
@@ -185,7 +185,7 @@ Public Class MainWindowTests
         Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount(sql) > 0 AndAlso Standby(), 120), "no parameters stored")
     End Sub
 
-    <Fact(Skip:="Open: in the merged suite the station of this class does not show its two detectors docked (passes on its own)")> Public Sub DeletingADeviceAsksThePasswordAndRemovesItsHistory()
+    <Fact> Public Sub DeletingADeviceAsksThePasswordAndRemovesItsHistory()
         Dim serial As String = UndockedWithHistory()
         SelectRow(serial)
         ' A wrong password is refused and the dialog stays for the right one.
@@ -195,7 +195,7 @@ Public Class MainWindowTests
         Assert.DoesNotContain(List().Items.Cast(Of ListViewItem)(), Function(i) SerialOf(i) = serial)
     End Sub
 
-    <Fact(Skip:="Open: in the merged suite the station of this class does not show its two detectors docked (passes on its own)")> Public Sub DeviceListGoesToCsvClipboardAndPrintedPage()
+    <Fact> Public Sub DeviceListGoesToCsvClipboardAndPrintedPage()
         m_Station.WaitForStandby()
         Dim file As String = Path.Combine(Path.GetTempPath(), "devicelist" & Process.GetCurrentProcess().Id & ".csv")
         Answering(Sub() Click("btnSave"), SaveAs(file))
@@ -228,7 +228,7 @@ Public Class MainWindowTests
         End Using
     End Sub
 
-    <Fact(Skip:="Open: in the merged suite the station of this class does not show its two detectors docked (passes on its own)")> Public Sub DeviceListFiltersSwitchesViewAndSorts()
+    <Fact> Public Sub DeviceListFiltersSwitchesViewAndSorts()
         Dim serial As String = UndockedWithHistory()
         Dim chk As CheckBox = CType(Part(g_MainForm, "chkConnectedDevice"), CheckBox)
         Assert.Contains(List().Items.Cast(Of ListViewItem)(), Function(i) SerialOf(i) = serial)
@@ -258,7 +258,7 @@ Public Class MainWindowTests
         Assert.Equal(first, second)
     End Sub
 
-    <Fact(Skip:="Open: in the merged suite no automatic calibration is stored within 5 min (passes on its own)")> Public Sub OverdueCalibrationIsStartedByThePollingAndStored()
+    <Fact> Public Sub OverdueCalibrationIsStartedByThePollingAndStored()
         WaitForStandby()
         Dim sql As String = "SELECT COUNT(*) FROM CHISTORY WHERE SERIALNO LIKE 'GX6K1002%'"
         Dim before As Integer = StationFixture.LogCount(sql)
@@ -273,6 +273,11 @@ Public Class MainWindowTests
             Assert.True(StationFixture.WaitFor(Function() g_Cradles(1).Device Is Nothing, 60), "not taken out")
             m_Station.Control("dock 2")
             Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount(sql) > before AndAlso Standby(), 300), "no automatic calibration stored")
+            ' The automatic work may end by switching the detector off; it is then put back for the tests after.
+            If StationFixture.WaitFor(Function() g_Cradles(1).Device Is Nothing, 20) Then
+                m_Station.Control("dock 2")
+                Assert.True(StationFixture.WaitFor(Function() g_MainForm.Status = frmMain.EnumStatus.DOWNLOAD, 30), "no download at docking")
+            End If
         Finally
             g_Setting.AutoCalibration = auto
             g_Setting.AutoCalibrationEveryTime = every

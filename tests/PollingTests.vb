@@ -18,7 +18,7 @@ Public Class PollingTests
         PutBack()
     End Sub
 
-    <Fact(Skip:="Open: in the merged suite the detector switched off is still listed (passes on the polling changes alone)")> Public Sub PowerOffSwitchesTheDetectorOff()
+    <Fact> Public Sub PowerOffSwitchesTheDetectorOff()
         m_Station.WaitForStandby()
         ' What the Power off menu does once confirmed; the COM thread then sends RO,W.
         With g_Cradles(1)

@@ -34,7 +34,7 @@ Public Class ResultsWindowTests
         con.ExecuteSql("INSERT INTO BUMP (SEQNO, RELNO, CRADLE, SERIALNO, USERID, STATIONID, DATES, DATE_PC, PROCESS_ERR, GAS1NAME, GAS1FULL, GAS1POINT, GAS1UNIT, GAS1JUDGE) " &
                        "VALUES (9001, 9001, ?, ?, ?, ?, ?, ?, 0, ?, 25, 1, ?, 1)", "DS6K00000001", serial, "USER-09", "STATION-09", #12/1/2098 10:00:00 AM#, #12/1/2098 10:00:00 AM#, "H2S", "ppm")
         Try
-            If g_MainForm Is Nothing Then g_MainForm = New frmMain
+            If g_MainForm Is Nothing OrElse g_MainForm.IsDisposed Then g_MainForm = New frmMain
             Dim frm As New frmStatus
             frm.RefreshResult(0)
             Dim lvw As ListView = CType(frm.Controls.Find("lvwBump", True)(0), ListView)

@@ -14,6 +14,8 @@ Public Class StationFixture
     Public ReadOnly Port As String
     ''' <summary>The simulator's network address, one of its own so that runs side by side keep apart.</summary>
     Public ReadOnly IP As String = "127.0.1." & (Process.GetCurrentProcess().Id Mod 250 + 2)
+    ''' <summary>Interval logs of GX6K1001 and GX6K1002 stored before this station ran (the database is shared).</summary>
+    Private ReadOnly m_LogsBefore As Integer()
 
     Public Sub New()
         Me.New("6000", True)
@@ -36,6 +38,7 @@ Public Class StationFixture
         Assert.True(WaitFor(Function() File.Exists(Port), 30), "the simulator did not start")
         ' The station downloads each detector that docks (its "download at docking" setting).
         If downloadAtDocking Then Control("set DF 1")
+        m_LogsBefore = {LogCount(IntervalLogs("GX6K1001")), LogCount(IntervalLogs("GX6K1002"))}
         Thread.Sleep(2000)
         If g_MainForm IsNot Nothing Then g_MainForm.Dispose()
         g_MainForm = New frmMain
@@ -86,11 +89,15 @@ Public Class StationFixture
         Assert.True(WaitFor(Function() g_Cradles.Count = 3 AndAlso DockedCount() = 2, 300), "station or detectors not found")
     End Sub
 
-    ''' <summary>Waits until both detectors are downloaded and the main window is back in standby.</summary>
+    Private Shared Function IntervalLogs(ByVal serial As String) As String
+        Return "SELECT COUNT(*) FROM LOG_HEAD WHERE TYPES = 1 AND SERIALNO LIKE '" & serial & "%'"
+    End Function
+
+    ''' <summary>Waits until both detectors are downloaded by this station and the main window is back in standby.</summary>
     Public Sub WaitForStandby()
         WaitForStation()
-        Assert.True(WaitFor(Function() LogCount("SELECT COUNT(*) FROM LOG_HEAD WHERE TYPES = 1 AND SERIALNO LIKE 'GX6K1001%'") > 0 _
-            AndAlso LogCount("SELECT COUNT(*) FROM LOG_HEAD WHERE TYPES = 1 AND SERIALNO LIKE 'GX6K1002%'") > 0 _
+        Assert.True(WaitFor(Function() LogCount(IntervalLogs("GX6K1001")) > m_LogsBefore(0) _
+            AndAlso LogCount(IntervalLogs("GX6K1002")) > m_LogsBefore(1) _
             AndAlso g_MainForm.Status = frmMain.EnumStatus.STANDBY, 240), "downloads did not end: " & g_MainForm.Status.ToString())
     End Sub
 

@@ -38,8 +38,9 @@ Public Class StationTests
         Assert.Equal(PingBravaniaStatus.IsBravania, PingBRAVANIA(m_Station.IP))
         ' The station holds the results of a run; they are read as frmNetwork reads a registered station.
         m_Station.WaitForStandby()
+        Dim bumps As Integer = StationFixture.LogCount("SELECT COUNT(*) FROM BUMP")
         m_Station.StartJob("StartBump")
-        Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount("SELECT COUNT(*) FROM BUMP") > 0 AndAlso g_MainForm.Status = frmMain.EnumStatus.STANDBY, 180), "no bump test")
+        Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount("SELECT COUNT(*) FROM BUMP") > bumps AndAlso g_MainForm.Status = frmMain.EnumStatus.STANDBY, 180), "no bump test")
         Dim ini As New IniFile
         ini.WriteValueToIniFile("Remote", "Count", "1", g_Setting.IniFileName)
         ini.WriteValueToIniFile("Remote", "1", "Station" & vbTab & m_Station.IP, g_Setting.IniFileName)
