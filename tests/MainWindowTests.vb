@@ -262,6 +262,10 @@ Public Class MainWindowTests
         WaitForStandby()
         Dim sql As String = "SELECT COUNT(*) FROM CHISTORY WHERE SERIALNO LIKE 'GX6K1002%'"
         Dim before As Integer = StationFixture.LogCount(sql)
+        ' The download at docking stores the detector's own calibration history too: the run is known by its saved line.
+        Dim lst As ListBox = CType(Part(g_MainForm, "lstLog"), ListBox)
+        Dim saved = Function() lst.Items.Cast(Of Object)().Count(Function(i) CStr(i).EndsWith(g_ClsAppMessage.GetMessage("Message063")))
+        Dim runs As Integer = saved()
         Dim auto As Boolean = g_Setting.AutoCalibration, every As Boolean = g_Setting.AutoCalibrationEveryTime
         Dim wait As Integer = g_Setting.WaitingTimeForAutoProcess
         ' Every docked detector is overdue; the polling thread checks one when it docks.
@@ -272,7 +276,7 @@ Public Class MainWindowTests
             m_Station.Control("undock 2")
             Assert.True(StationFixture.WaitFor(Function() g_Cradles(1).Device Is Nothing, 60), "not taken out")
             m_Station.Control("dock 2")
-            Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount(sql) > before AndAlso Standby(), 300), "no automatic calibration stored")
+            Assert.True(StationFixture.WaitFor(Function() saved() > runs AndAlso StationFixture.LogCount(sql) > before AndAlso Standby(), 300), "no automatic calibration stored")
             ' The automatic work may end by switching the detector off; it is then put back for the tests after.
             If StationFixture.WaitFor(Function() g_Cradles(1).Device Is Nothing, 20) Then
                 m_Station.Control("dock 2")
