@@ -88,10 +88,14 @@ Public Class DeviceForm
     Public Function Open(ByVal serial As String, ByVal edit As Boolean) As Form
         ' A detector the station reports busy opens no form.
         Assert.True(StationFixture.WaitFor(Function() Not g_MainForm.BusyState(Device(serial)), 60), "detector busy")
-        SelectDevice(serial)
-        Run(g_MainForm, If(edit, "mniEdit_Click", "lvwDevice_DoubleClick"))
-        Dim frm As Form = g_MainForm.OwnedForms.FirstOrDefault(Function(f) f.Name.StartsWith("frmDevice") AndAlso Not f.IsDisposed)
-        Assert.NotNull(frm)
+        ' The list shows the parameters just read on the next poll: until then its row opens nothing, and is asked again.
+        Dim frm As Form = Nothing
+        Assert.True(StationFixture.WaitFor(Function()
+                                               SelectDevice(serial)
+                                               Run(g_MainForm, If(edit, "mniEdit_Click", "lvwDevice_DoubleClick"))
+                                               frm = g_MainForm.OwnedForms.FirstOrDefault(Function(f) f.Name.StartsWith("frmDevice") AndAlso Not f.IsDisposed)
+                                               Return frm IsNot Nothing OrElse StationFixture.WaitFor(Function() False, 1)
+                                           End Function, 30), "no form opened")
         StationFixture.WaitFor(Function() False, 1)
         Return frm
     End Function
