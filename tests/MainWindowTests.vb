@@ -257,13 +257,28 @@ Public Class MainWindowTests
         second.Reverse()
         Assert.Equal(first, second)
     End Sub
+End Class
+
+' The automatic work may switch its detectors off when it ends, so it runs on a station of its own.
+<CollectionDefinition("AutomaticWork")>
+Public Class AutomaticWorkCollection
+    Implements ICollectionFixture(Of StationFixture)
+End Class
+
+<Collection("AutomaticWork")>
+Public Class AutomaticWorkTests
+    Private ReadOnly m_Station As StationFixture
+
+    Public Sub New(ByVal station As StationFixture)
+        m_Station = station
+    End Sub
 
     <Fact> Public Sub OverdueCalibrationIsStartedByThePollingAndStored()
-        WaitForStandby()
+        m_Station.WaitForStandby()
         Dim sql As String = "SELECT COUNT(*) FROM CHISTORY WHERE SERIALNO LIKE 'GX6K1002%'"
         Dim before As Integer = StationFixture.LogCount(sql)
         ' The download at docking stores the detector's own calibration history too: the run is known by its saved line.
-        Dim lst As ListBox = CType(Part(g_MainForm, "lstLog"), ListBox)
+        Dim lst As ListBox = CType(MainWindowTests.Part(g_MainForm, "lstLog"), ListBox)
         Dim saved = Function() lst.Items.Cast(Of Object)().Count(Function(i) CStr(i).EndsWith(g_ClsAppMessage.GetMessage("Message063")))
         Dim runs As Integer = saved()
         Dim auto As Boolean = g_Setting.AutoCalibration, every As Boolean = g_Setting.AutoCalibrationEveryTime
@@ -276,12 +291,7 @@ Public Class MainWindowTests
             m_Station.Control("undock 2")
             Assert.True(StationFixture.WaitFor(Function() g_Cradles(1).Device Is Nothing, 60), "not taken out")
             m_Station.Control("dock 2")
-            Assert.True(StationFixture.WaitFor(Function() saved() > runs AndAlso StationFixture.LogCount(sql) > before AndAlso Standby(), 300), "no automatic calibration stored")
-            ' The automatic work may end by switching the detector off; it is then put back for the tests after.
-            If StationFixture.WaitFor(Function() g_Cradles(1).Device Is Nothing, 20) Then
-                m_Station.Control("dock 2")
-                Assert.True(StationFixture.WaitFor(Function() g_MainForm.Status = frmMain.EnumStatus.DOWNLOAD, 30), "no download at docking")
-            End If
+            Assert.True(StationFixture.WaitFor(Function() saved() > runs AndAlso StationFixture.LogCount(sql) > before AndAlso g_MainForm.Status = frmMain.EnumStatus.STANDBY, 300), "no automatic calibration stored")
         Finally
             g_Setting.AutoCalibration = auto
             g_Setting.AutoCalibrationEveryTime = every
