@@ -42,12 +42,7 @@ Public Class ResultsWindowTests
             Assert.NotEqual(IntPtr.Zero, lvw.Handle)
             lvw.Items(0).Selected = True
             ' An error box is answered, so that a fault fails the test rather than waiting.
-            Dim done As New Threading.ManualResetEvent(False)
-            Dim answer As New Threading.Thread(Sub() StationFixture.AnswerDialogs(done))
-            answer.Start()
-            GetType(ListView).GetMethod("OnItemActivate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lvw, {EventArgs.Empty})
-            done.Set()
-            answer.Join()
+            StationFixture.AnsweringDialogs(Sub() GetType(ListView).GetMethod("OnItemActivate", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lvw, {EventArgs.Empty}))
             Dim log As frmLog = g_MainForm.OwnedForms.OfType(Of frmLog).First()
             Assert.Equal(g_ClsAppMessage.GetMessage("String064") & "\2098/12", CType(log.Controls.Find("tvwHistory", True)(0), TreeView).SelectedNode.FullPath)
             ' A bump test row shows its record in the header and then gives up its selection, as a click on it does.
@@ -145,8 +140,6 @@ Public Class CancelTests
         Dim lst As ListBox = CType(g_MainForm.Controls.Find("lstLog", True)(0), ListBox)
         lst.Items.Clear()
         m_Station.StartJob(job)
-        ' A job asked for while the station still ends a download may not start: it is asked for again.
-        If Not StationFixture.WaitFor(Function() g_MainForm.Status = running, 30) Then m_Station.StartJob(job)
         Assert.True(StationFixture.WaitFor(Function() g_MainForm.Status = running, 60), job & " did not start")
         ' Ctrl+Shift+Q cancels the running job.
         GetType(frmMain).GetMethod("frmMain_KeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance) _

@@ -86,14 +86,7 @@ Public Class SlipTests
             devices.Items.Add(New ListViewItem(New String() {"", "", serial, "", "GX-6000"})).Selected = True
         Next
         con.Disconnect()
-        Dim done As New Threading.ManualResetEvent(False)
-        Dim answer As New Threading.Thread(Sub() StationFixture.AnswerDialogs(done))
-        answer.Start()
-
-        GetType(frmMain).GetMethod("DeleteDevice", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, Nothing)
-
-        done.Set()
-        answer.Join()
+        StationFixture.AnsweringDialogs(Sub() GetType(frmMain).GetMethod("DeleteDevice", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, Nothing))
         main.Dispose()
         Assert.Equal(0, StationFixture.LogCount("SELECT COUNT(*) FROM CLATESTHIST WHERE SERIALNO LIKE 'GX6K900%'"))
     End Sub

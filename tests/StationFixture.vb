@@ -43,21 +43,23 @@ Public Class StationFixture
         If g_MainForm IsNot Nothing Then g_MainForm.Dispose()
         g_MainForm = New frmMain
         ' A start-up notice (cylinders about to expire) is answered with OK, as the user does.
-        Dim done As New ManualResetEvent(False)
-        Dim answer As New Thread(Sub() AnswerDialogs(done))
-        answer.Start()
-        g_MainForm.Show()
-        done.Set()
-        answer.Join()
+        AnsweringDialogs(AddressOf g_MainForm.Show)
     End Sub
 
-    ''' <summary>Answers each modal dialog with OK until done, as the user does (the password dialog: user, no password).</summary>
-    Friend Shared Sub AnswerDialogs(ByVal done As Threading.ManualResetEvent)
-        Do Until done.WaitOne(300)
-            For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                If f.Modal Then f.BeginInvoke(Sub() f.DialogResult = DialogResult.OK)
-            Next
-        Loop
+    ''' <summary>Runs a step while each modal dialog it opens is answered with OK, as the user does (the password dialog: user, no password).</summary>
+    Friend Shared Sub AnsweringDialogs(ByVal act As Action)
+        Dim done As New ManualResetEvent(False)
+        Dim answer As New Thread(Sub()
+                                     Do Until done.WaitOne(300)
+                                         For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                             If f.Modal Then f.BeginInvoke(Sub() f.DialogResult = DialogResult.OK)
+                                         Next
+                                     Loop
+                                 End Sub)
+        answer.Start()
+        act()
+        done.Set()
+        answer.Join()
     End Sub
 
     ''' <summary>Pumps the window's messages until the condition holds or the time is up.</summary>
