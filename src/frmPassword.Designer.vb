@@ -31,7 +31,7 @@ Partial Class frmPassword
         '
         Me.lblPassword.Location = New System.Drawing.Point(12, 14)
         Me.lblPassword.Name = "lblPassword"
-        Me.lblPassword.Size = New System.Drawing.Size(320, 24)
+        Me.lblPassword.Size = New System.Drawing.Size(400, 24)
         Me.lblPassword.TabIndex = 0
         Me.lblPassword.Text = "Password"
         '
@@ -41,12 +41,12 @@ Partial Class frmPassword
         Me.txtPassword.MaxLength = 20
         Me.txtPassword.Name = "txtPassword"
         Me.txtPassword.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
-        Me.txtPassword.Size = New System.Drawing.Size(320, 27)
+        Me.txtPassword.Size = New System.Drawing.Size(400, 27)
         Me.txtPassword.TabIndex = 1
         '
         'btnOK
         '
-        Me.btnOK.Location = New System.Drawing.Point(166, 86)
+        Me.btnOK.Location = New System.Drawing.Point(246, 86)
         Me.btnOK.Name = "btnOK"
         Me.btnOK.Size = New System.Drawing.Size(80, 30)
         Me.btnOK.TabIndex = 2
@@ -56,7 +56,7 @@ Partial Class frmPassword
         'btnCancel
         '
         Me.btnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
-        Me.btnCancel.Location = New System.Drawing.Point(252, 86)
+        Me.btnCancel.Location = New System.Drawing.Point(332, 86)
         Me.btnCancel.Name = "btnCancel"
         Me.btnCancel.Size = New System.Drawing.Size(80, 30)
         Me.btnCancel.TabIndex = 3
@@ -68,7 +68,7 @@ Partial Class frmPassword
         Me.AcceptButton = Me.btnOK
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Inherit
         Me.CancelButton = Me.btnCancel
-        Me.ClientSize = New System.Drawing.Size(344, 128)
+        Me.ClientSize = New System.Drawing.Size(424, 128)
         Me.ControlBox = False
         Me.Controls.Add(Me.btnCancel)
         Me.Controls.Add(Me.btnOK)
