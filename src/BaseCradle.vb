@@ -729,7 +729,7 @@ Public Class Cradles
         Try
             Dim cradle As BaseCradle
             Dim i As Integer
-            For i = 0 To List.Count - 1
+            For i = List.Count - 1 To 0 Step -1
                 cradle = CType(List.Item(i), BaseCradle)
                 If cradle.CommPort = port Then
                     If Not cradle.Device Is Nothing Then

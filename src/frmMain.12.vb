@@ -447,6 +447,8 @@ Partial Public Class frmMain
             bolTest = True
             ' The loop runs backwards because RemoveByPort shortens g_Cradles during the loop.
             For z = g_Cradles.Count - 1 To 0 Step -1
+                ' RemoveByPort removes every cradle on the port, so z may already be past the end.
+                If z > g_Cradles.Count - 1 Then Continue For
                 Dim aDevice As BaseCradle = g_Cradles(z)     ' This is BaseCradle, not BaseDevice
                 If Not aDevice.Confirm Then
                     bolTest = False
