@@ -1717,13 +1717,13 @@ Public MustInherit Class BaseDevice
                 FileOpen(fNo, fpath, OpenMode.Binary, OpenAccess.Read)
 
                 ' Steps one sector at a time from the first sector and stops at the first sector
-                ' whose first four bytes are all FF. eSec is left on that blank sector, not on the
-                ' last written one.
+                ' whose first four bytes are all FF, or at AlarmHeadSectorEp. eSec is left on that
+                ' blank sector, not on the last written one.
                 Do
                     eSec = eSec + AlarmHeadSectorSz
                     ef1 = getFlashDump(fNo, eSec, len_sp)
                     If ef1(0) = &HFF And ef1(1) = &HFF And ef1(2) = &HFF And ef1(3) = &HFF Then Exit Do
-                Loop
+                Loop While eSec < AlarmHeadSectorEp
 
                 FileClose(fNo)
 
