@@ -229,6 +229,7 @@ mSkip:
         Dim pp2 As Integer
         Dim CntSt As String
         Dim dic As Object
+        Dim recLen As Integer = 4
         ' The error path jumps past SetData = True, so the function returns False while still
         ' advancing st.
         SetData = False
@@ -264,6 +265,7 @@ mSkip:
             Dim lb As Integer
             Dim lc As Integer
             cyc = g_ClsOther.CheckToEventValue(vData(st + 3))
+            If cyc = -182 Then recLen = 20
             ' Channel 15 applies the event to every sensor from 0 to m_SensorCmdCount - 1.
             If cntwk = 15 Then
                 lb = 0
@@ -282,7 +284,7 @@ mSkip:
                     ' time.
                     dt = DateAdd("s", (dd + TimeCount(lp2) * GasBase.Interval), GasBase.Dates)
                     ' Event code -182 carries 16 bytes of text after the record. Nulls are turned
-                    ' into spaces, and st skips those bytes once after the loop.
+                    ' into spaces, and st skips those bytes at mSkip.
                     If cyc = -182 Then
                         str1 = ""
                         For i = 1 To 16
@@ -299,15 +301,12 @@ mSkip:
                     End If
                 End If
             Next
-
-            If cyc = -182 Then
-                st = st + 16
-            End If
         End If
         SetData = True
 mSkip:
-        ' Every data record is 4 bytes, and this step runs on both the success and the error path.
-        st = st + 4
+        ' Every data record is 4 bytes, 20 with the text of event -182, and this step runs on both
+        ' the success and the error path.
+        st = st + recLen
 
     End Function
 
@@ -442,7 +441,7 @@ mSkip:
     Private Sub ClearEventBuffer()
         Dim i As Integer
         mDataCount = (0)
-        For i = 0 To UBound(GasDatas) - 1
+        For i = 0 To UBound(GasDatas)
             GasDatas(i).SeqNo = 0
             GasDatas(i).Events = (-101)
             GasDatas(i).GasNo = (-101)
@@ -455,7 +454,7 @@ mSkip:
         Dim j As Integer
         mCount = (0)
         For i = 0 To 2
-            For j = 0 To UBound(GasDataHist, 2) - 1
+            For j = 0 To UBound(GasDataHist, 2)
                 GasDataHist(i, j).SeqNo = (-1)
                 GasDataHist(i, j).Before = (-101)
                 GasDataHist(i, j).After = (-101)
@@ -519,7 +518,7 @@ mSkip:
     Private Sub ClearSettingBuffer()
         Dim i As Integer
         mSettingCnt = (0)
-        For i = 0 To UBound(SettingDatas) - 1
+        For i = 0 To UBound(SettingDatas)
             SettingDatas(i).SeqNo = 0
             SettingDatas(i).ChangeDate = (#1/1/1900#)
             SettingDatas(i).Pno = ("")
