@@ -146,10 +146,18 @@ Partial Public Class CX5
             getPntAds(fpath, 9, tmp, istr)
             If istr Then
                 AlarmEventFileRead = AlarmEventFileRead_sub(logOleDB, fpath, tmp, EventAlarmSectorSp + EventAlarmSectorSz - 1)
+                If AlarmEventFileRead <> 0 Then
+                    logOleDB.RollbackSubTrans()
+                    Return AlarmEventFileRead
+                End If
             End If
             ' The _sub routines catch and log their own exceptions and return -9, so this Catch
             ' only sees failures of Begin, getPntAds or the commit.
             AlarmEventFileRead = AlarmEventFileRead_sub(logOleDB, fpath, EventAlarmSectorSp, tmp - 1)
+            If AlarmEventFileRead <> 0 Then
+                logOleDB.RollbackSubTrans()
+                Return AlarmEventFileRead
+            End If
             logOleDB.CommitSubTrans()
             Return 0
         Catch ex As Exception
@@ -344,8 +352,16 @@ Partial Public Class CX5
             getPntAds(fpath, 10, tmp, istr)
             If istr Then
                 TroubleEventFileRead = TroubleEventFileRead_sub(logOleDB, fpath, tmp, EventTroubleSectorSp + EventTroubleSectorSz - 1)
+                If TroubleEventFileRead <> 0 Then
+                    logOleDB.RollbackSubTrans()
+                    Return TroubleEventFileRead
+                End If
             End If
             TroubleEventFileRead = TroubleEventFileRead_sub(logOleDB, fpath, EventTroubleSectorSp, tmp - 1)
+            If TroubleEventFileRead <> 0 Then
+                logOleDB.RollbackSubTrans()
+                Return TroubleEventFileRead
+            End If
             logOleDB.CommitSubTrans()
             Return 0
         Catch ex As Exception
