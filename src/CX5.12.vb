@@ -110,8 +110,10 @@ Partial Public Class CX5
 
             If isOver Then
                 resp = PowerOnOffEventFileRead_sub(logOleDB, fpath, lpCnt, PowerSectorSp + PowerSectorSz - 1)
+                If resp <> 0 Then Throw New Exception("Power event read error: " & resp)
             End If
             resp = PowerOnOffEventFileRead_sub(logOleDB, fpath, PowerSectorSp, lpCnt - 1)
+            If resp <> 0 Then Throw New Exception("Power event read error: " & resp)
 
             logOleDB.CommitSubTrans()
             PowerOnOffEventFileRead = 0
@@ -285,6 +287,7 @@ Partial Public Class CX5
             Call ClearHistBuffer()
 
             CalibrationHistoryFileRead = CalibrationHistoryFileRead_sub(cradle, calDatePc, calDatePcStart, logOleDB, fpath, subtrans, CalibrationSectorSp, CalibrationSectorSp + CalibrationSectorSz - 1)
+            If CalibrationHistoryFileRead <> 0 Then Throw New Exception("Calibration history read error: " & CalibrationHistoryFileRead)
 
             If subtrans Then
                 logOleDB.CommitSubTrans()
