@@ -192,6 +192,7 @@ Partial Public Class CX5
 
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message + vbCrLf + ex.StackTrace)
+            Throw
         End Try
     End Sub
 End Class
