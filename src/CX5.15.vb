@@ -194,7 +194,7 @@ Partial Public Class CX5
                 SQL = "Insert Into Setting_Event(SeqNo,RelNo,CHANGE_DATE,PNO,Dates,SETTINGDATA) Values ("
 
                 SQL &= "" & w_SeqNo & "," & w_HeadSeqNo & ","
-                SQL &= "#" & Format(SettingDatas(seqZZZ).ChangeDate, "") & "#,"
+                SQL &= "#" & Format(SettingDatas(seqZZZ).ChangeDate, LocaleDateFormat) & "#,"
                 SQL &= "'" & SqlQuoteText(SettingDatas(seqZZZ).Pno) & "',"
                 SQL &= "#" & Format(Now, LocaleDateFormat) & "#,"
                 SQL &= "'" & SqlQuoteText(SettingDatas(seqZZZ).SettingData) & "');"
