@@ -330,7 +330,7 @@ Partial Public Class CX5 : Inherits BaseDevice
 
     Private Function ch2port(ByVal ch As Short) As Short
         Dim port As Short = -1
-        If ch > m_SensorCmdCount - 1 + 1 Then Exit Function
+        If ch > m_SensorCmdCount - 1 + 1 Then Return port
         ' A channel named "---" counts as unused and keeps port -1. Any other name maps the
         ' channel to the port with the same number.
         If m_name.Read.Data(ch) <> "---" Then port = ch
