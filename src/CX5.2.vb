@@ -418,10 +418,10 @@ Partial Public Class CX5
     End Function
 
     ''' <summary>
-    ''' Unlike the other methods, this one has no Try. A short or non-numeric response raises an
-    ''' exception to the caller instead of returning -9.
+    ''' As in the other methods, a short or non-numeric response returns -9.
     ''' </summary>
     Public Overrides Function OxyAlarmTypeWrite(ByVal OxyAlarmType As Integer) As Integer
+        Try
         m_CommTimeOut = g_Setting.TimeOutA
 
         Dim strCommand As String 'CMD
@@ -456,6 +456,10 @@ Partial Public Class CX5
         'read data
         m_OxyAlarmType.Read = CInt(strSendCmd.Substring(10, 1))
         Return 0
+
+        Catch ex As Exception
+            Return -9
+        End Try
 
     End Function
     'AU
