@@ -435,6 +435,7 @@ Partial Public Class CX5
             t_SPAddr = SectorHead
             t_EPAddr = SectorHead + PowerSectorSz / IRDA_GETN - 1
             t_Stat = GetBinDump(FilePath, t_SPAddr, t_EPAddr)
+            If t_Stat <> 0 Then Return t_Stat
 
             'アラームトレンドの取り込み
             LoopCount = 1
@@ -446,6 +447,7 @@ Partial Public Class CX5
                 t_EPAddr = SectorHead + AlarmTrendSectorSz / IRDA_GETN - 1
                 Dim hbo As Integer = SectorHead + AlarmTrendSectorSz / IRDA_GETN / 2
                 t_Stat = GetBinDump(FilePath, t_SPAddr, t_EPAddr)
+                If t_Stat <> 0 Then Return t_Stat
                 LoopCount += 1
                 If LoopCount > 10 Then
                     Exit Do
@@ -459,21 +461,25 @@ Partial Public Class CX5
             ' a single sector size.
             t_EPAddr = SectorHead + (IntervalSectorEp + IntervalSectorSz - IntervalSectorSp) / IRDA_GETN - 1
             t_Stat = GetBinDump(FilePath, t_SPAddr, t_EPAddr)
+            If t_Stat <> 0 Then Return t_Stat
 
             SectorHead = EventAlarmSectorSp / IRDA_GETN
             t_SPAddr = SectorHead
             t_EPAddr = SectorHead + EventAlarmSectorSz / IRDA_GETN - 1
             t_Stat = GetBinDump(FilePath, t_SPAddr, t_EPAddr)
+            If t_Stat <> 0 Then Return t_Stat
 
             SectorHead = EventTroubleSectorSp / IRDA_GETN
             t_SPAddr = SectorHead
             t_EPAddr = SectorHead + EventTroubleSectorSz / IRDA_GETN - 1
             t_Stat = GetBinDump(FilePath, t_SPAddr, t_EPAddr)
+            If t_Stat <> 0 Then Return t_Stat
 
             SectorHead = CalibrationSectorSp / IRDA_GETN
             t_SPAddr = SectorHead
             t_EPAddr = SectorHead + CalibrationSectorSz / IRDA_GETN - 1
             t_Stat = GetBinDump(FilePath, t_SPAddr, t_EPAddr)
+            If t_Stat <> 0 Then Return t_Stat
 
             Return 0
 
