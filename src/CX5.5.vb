@@ -328,9 +328,8 @@ Partial Public Class CX5
                 retry_count += 1
             Loop
 
-            ' The single character passes through Hex before conversion to Integer. Digits 0–9
-            ' keep their value.
-            m_DemandZero.Data1 = CType(Conversion.Hex(res.Substring(10, 1)), Integer)
+            ' The single character is read as one hex digit, as in DemandZeroRead.
+            m_DemandZero.Data1 = CType("&H" & res.Substring(10, 1), Integer)
 
             Return 0
 
@@ -682,10 +681,10 @@ Partial Public Class CX5
             'データをセットする
             For cnt = 1 To SensorCmdCount
                 ' Each sensor's result is one character at consecutive indices from 10, with no
-                ' separators. A "1" stores 0 and a "0" stores 1, so SensorIsOK holds the inverse
-                ' of the reply digit. Any other character, such as a blank for a sensor that is
+                ' separators. A "1", "2" or "4" stores 0 and a "0" stores 1, so SensorIsOK is 1
+                ' only for an OK reply. Any other character, such as a blank for a sensor that is
                 ' off, leaves that entry as it was.
-                If res.Substring(10 + (cnt - 1), 1) = "1" Then
+                If res.Substring(10 + (cnt - 1), 1) = "1" OrElse res.Substring(10 + (cnt - 1), 1) = "2" OrElse res.Substring(10 + (cnt - 1), 1) = "4" Then
                     m_ZeroCalibration.Write.SensorIsOK(cnt - 1) = 0
                 ElseIf (res.Substring(10 + (cnt - 1), 1) = "0") Then
                     m_ZeroCalibration.Write.SensorIsOK(cnt - 1) = 1
