@@ -283,6 +283,9 @@ ExitLoop:
             Dim strCmdTail As String = CHR_EOT
             Dim strResp As String = ""
             iAddress = MakeCmdStrAndSendCmdStr(strCmdHead, strCmdType, strCmdPar1, strCmdTail, strResp, 19)
+            If iAddress <> 0 Then
+                Return iAddress
+            End If
 
             ' A NAK is stored as -1 so a refusal stays distinct from a flag value of 0.
             If strResp.Substring(10, 1) <> CHR_NAK Then
@@ -347,6 +350,9 @@ ExitLoop:
             Dim strCmdTail As String = CHR_EOT
             Dim strResp As String = ""
             iAddress = MakeCmdStrAndSendCmdStr(strCmdHead, strCmdType, strCmdPar1, strCmdTail, strResp, 19)
+            If iAddress <> 0 Then
+                Return iAddress
+            End If
 
             If strResp.Substring(10, 1) <> CHR_NAK Then
                 m_BumpLimitChekALL = CShort(strResp.Substring(10, 1))
