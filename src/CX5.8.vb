@@ -569,7 +569,8 @@ Partial Public Class CX5
             End If
             Return m_Complete.Complete
         Catch ex As Exception
-            Return True
+            m_Complete.Complete = False
+            Return False
         End Try
     End Function
 
