@@ -55,9 +55,9 @@ Partial Public Class CX5
                 System.Threading.Thread.Sleep(10)
                 Application.DoEvents()
                 ' Two 238 (0xEE) bytes start a record, and the byte at +4 selects header, trailer
-                ' or data. Indexing up to +4 can run past the buffer; the exception then rolls
-                ' everything back.
-                If vData(pst) = 238 And vData(pst + 1) = 238 Then
+                ' or data. A marker with fewer than five bytes left in the buffer is passed to
+                ' NextOne.
+                If pst <= UBound(vData) - 4 AndAlso vData(pst) = 238 AndAlso vData(pst + 1) = 238 Then
                     Select Case vData(pst + 4)
                         Case 0, 64
                             ' A new header closes the previous interval first, so each interval is
@@ -167,6 +167,7 @@ Partial Public Class CX5
                                     End If
                                 Loop
                                 FileClose(FnTrd)
+                                FnTrd = 0
                             Else
                                 If Not NextOne(rec_type, fno, esector, bSpt, pst, sectLen, vData) Then
                                     Exit Do
@@ -211,6 +212,9 @@ Partial Public Class CX5
             IntervalTrendFileRead = -9
         Finally
             FileClose(fno)
+            If FnTrd <> 0 Then
+                FileClose(FnTrd)
+            End If
         End Try
     End Function
     Public Sub getAdderssCX5(ByVal fpath As String, ByRef sp As Long, ByRef eSec As Long, ByRef rec_type As Integer)
