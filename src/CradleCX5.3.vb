@@ -391,6 +391,7 @@ Partial Public Class CradleCX5
             lData = CType(lSplit(0), String).PadLeft(3, "0"c) & "," & CType(lSplit(1), String).PadLeft(3, "0"c) & "," & CType(lSplit(2), String).PadLeft(3, "0"c) & "," & CType(lSplit(3), String).PadLeft(3, "0"c)
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+            Throw
         End Try
         Return lData
     End Function
