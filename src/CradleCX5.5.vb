@@ -338,9 +338,10 @@ Partial Public Class CradleCX5
     Friend Overrides Function AlarmCheckValueRead(ByVal dat As Integer) As Integer
         Dim data As String()
         Try
-            ' The cached array is cleared before the exchange. Nothing from an earlier read
-            ' survives this call.
-            m_AlarmCheckValue = Nothing
+            ' Row dat of the cached array is cleared before the exchange. Nothing from an earlier
+            ' read of that row survives this call.
+            If m_AlarmCheckValue Is Nothing Then ReDim m_AlarmCheckValue(99, 8)
+            For i As Integer = 0 To 8 : m_AlarmCheckValue(dat, i) = 0 : Next
 
             '//set communication time out///////////////////////////////////////////////////////////////////////////////
             m_CommTimeOut = g_Setting.TimeOutA
@@ -381,7 +382,8 @@ Partial Public Class CradleCX5
     Friend Overrides Function AlarmCheckValueWrite(ByVal dat As Integer, ByVal data As Integer(,)) As Integer
         Dim rev As String()
         Try
-            m_AlarmCheckValue = Nothing
+            If m_AlarmCheckValue Is Nothing Then ReDim m_AlarmCheckValue(99, 8)
+            For i As Integer = 0 To 8 : m_AlarmCheckValue(dat, i) = 0 : Next
 
             '//set communication time out///////////////////////////////////////////////////////////////////////////////
             m_CommTimeOut = g_Setting.TimeOutA
