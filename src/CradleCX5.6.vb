@@ -27,7 +27,7 @@ Partial Public Class CradleCX5
             ' The response holds a 4-character send flag at offset 10. "0000" means sending is
             ' off, and any other value means on.
             m_MailSetting.SendMail = IIf(StrResponse.Substring(10, 4) = "0000", False, True)
-            m_MailSetting.SeverDomain = StrResponse.Substring(15, 32)
+            m_MailSetting.SeverDomain = Trim(StrResponse.Substring(15, 32))
             ' From offset 48 on, the fields are comma-separated: four address octets, then the
             ' time zone. The 32-character domain ends at 46 and a comma sits at 47.
             Dim buff As Array = Split(StrResponse.Substring(48), ",")
@@ -130,9 +130,9 @@ Partial Public Class CradleCX5
             If result <> 0 Then Return result
 
             If StrResponse.Substring(10, 2) = "00" Then
-                m_MailFromTo.SendFrom = StrResponse.Substring(13, 128)
+                m_MailFromTo.SendFrom = Trim(StrResponse.Substring(13, 128))
             Else
-                m_MailFromTo.SendTo = StrResponse.Substring(13, 128)
+                m_MailFromTo.SendTo = Trim(StrResponse.Substring(13, 128))
             End If
             Return 0
         Catch ex As Exception
