@@ -67,6 +67,9 @@ Partial Public Class CradleGX6000
             Dim ErrCode As Integer
             Dim retMsg As String = ""
             ErrCode = SendBinReceiveBin(Cmd, Res, dat, Chr(&H4), BinData, 256)
+            If ErrCode <> 0 Then
+                Return ErrCode
+            End If
             Return 0
         Catch ex As Exception
             Return -9
