@@ -432,7 +432,10 @@ Partial Public Class CradleGX6000
 
     Friend Overrides Function AlarmCheckValueRead(ByVal dat As Integer) As Integer
         Try
-            m_AlarmCheckValue = Nothing
+            If m_AlarmCheckValue Is Nothing Then ReDim m_AlarmCheckValue(99, 8)
+            For i As Integer = 0 To m_AlarmCheckValue.GetUpperBound(1)
+                m_AlarmCheckValue(dat, i) = 0
+            Next
             m_CommTimeOut = mdlCalibrationStation.g_Setting.TimeOutA
 
             Dim strCmd As String = "DA"
@@ -461,7 +464,10 @@ Partial Public Class CradleGX6000
 
     Friend Overrides Function AlarmCheckValueWrite(ByVal dat As Integer, ByVal data(,) As Integer) As Integer
         Try
-            m_AlarmCheckValue = Nothing
+            If m_AlarmCheckValue Is Nothing Then ReDim m_AlarmCheckValue(99, 8)
+            For i As Integer = 0 To m_AlarmCheckValue.GetUpperBound(1)
+                m_AlarmCheckValue(dat, i) = 0
+            Next
             m_CommTimeOut = mdlCalibrationStation.g_Setting.TimeOutA
 
             Dim strCmd As String = "DA"
