@@ -87,7 +87,7 @@ Partial Public Class GX6000
                 End If
             End If
             '最低値発生日時  null
-            If Not (vData(st + 13) = &HDD And vData(st + 13) = &HDD) Then
+            If Not (vData(st + 13) = &HDD And vData(st + 14) = &HDD) Then
                 GasLists(msn).MinDate = logDate(vData, st + 13)
             Else
                 GasLists(msn).MinDate = #1/1/1900#
@@ -219,7 +219,7 @@ Partial Public Class GX6000
         ' The first index of GasDataHist is the sensor slot, 0–5.
         mCount = 0
 
-        For i = 0 To UBound(GasDataHist, 1) - 1
+        For i = 0 To UBound(GasDataHist, 2)
             For j = 0 To 5
                 GasDataHist(j, i).SeqNo = -1
                 GasDataHist(j, i).Before = -101
@@ -408,7 +408,7 @@ Partial Public Class GX6000
         ' Nothing is stored when the channel has no port. Only history row 0 is written.
         port = ch2port(gasNo)
         If port <> -1 Then
-            With GasDataHist(port, 0)
+            With GasDataHist(gasNo, 0)
                 .After = after_result
                 .Before = defore_concentration
                 .BumpJudge = CInt(judge)
