@@ -180,7 +180,7 @@ Partial Public Class GX6000
                     ' Two bytes between the header and the snapshot values are skipped.
                     tmpVal = tmpVal + 2
 
-                    Call SetSnapData(readData, tmpVal, logOleDB)
+                    If Not SetSnapData(readData, tmpVal, logOleDB) Then Continue For
                     ' LunchBreak 2 or 3 goes to the leak routine. Every other value is saved as a
                     ' normal snapshot.
                     If GasBase.LunchBreak < 2 Or GasBase.LunchBreak > 3 Then
