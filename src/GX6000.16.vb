@@ -15,6 +15,7 @@ Partial Public Class GX6000
     'Insert Into Log_Head with the range value from gas specific information
     'And Insert SnapShot from begin up to finish
     Private Sub InsertSnapShot(ByVal logOleDB As OleDbCon)
+        Dim headSeq As Long = -1
         Try
             Dim nTmp As Integer
             Dim hSeq As Long
@@ -115,6 +116,7 @@ Partial Public Class GX6000
 
                 'Execute InsertInto Log_Head(...) Value .....
                 logOleDB.ExecuteSql(smpTime)
+                headSeq = hSeq
 
                 'select max seq for SnapShot
                 smpTime = "SELECT MAX(SEQNO)+1"
@@ -156,10 +158,14 @@ Partial Public Class GX6000
 
                 'Execute InsertInto SnapShot (..) Value .....
                 logOleDB.ExecuteSql(smpTime)
+                headSeq = -1
 
             End If
         Catch ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbNewLine & ex.StackTrace)
+            If headSeq >= 0 Then
+                logOleDB.ExecuteSql("DELETE FROM Log_Head WHERE SeqNo = ?", headSeq)
+            End If
         End Try
     End Sub
 
