@@ -337,6 +337,7 @@ Partial Public Class GX6000
             End If
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message + vbNewLine + ex.StackTrace)
+            Throw
         End Try
     End Sub
 
