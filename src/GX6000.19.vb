@@ -114,8 +114,8 @@ Partial Public Class GX6000
             SQL = SQL & "#" & Format(LastBump.Read.CalDate(I), LocaleDateFormat) & "#,"
             SQL = SQL & logOleDB.Val2SqlStr(LastBump.Read.Before(I))
             If I = 4 Or I = 5 Then
-                SQL = SQL & "," & logOleDB.Val2SqlStr(LastBump.Read.BeforeIsLo(I))
                 SQL = SQL & "," & logOleDB.Val2SqlStr(LastBump.Read.AfterIsLo(I))
+                SQL = SQL & "," & logOleDB.Val2SqlStr(LastBump.Read.BeforeIsLo(I))
             End If
             SQL = SQL & IIf(I = SensorCmdCount - 1, ");", ",")
         Next I
