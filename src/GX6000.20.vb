@@ -271,7 +271,7 @@ Partial Public Class GX6000
 
                 sqlStr = "Insert Into Setting_Event(SeqNo,RelNo,CHANGE_DATE,PNO,Dates,SETTINGDATA) Values ("
                 sqlStr = sqlStr & dataID & "," & hdId & ","
-                sqlStr = sqlStr & "#" & Format(SettingDatas(ii).ChangeDate, "") & "#,"
+                sqlStr = sqlStr & "#" & Format(SettingDatas(ii).ChangeDate, LocaleDateFormat) & "#,"
                 sqlStr = sqlStr & "'" & Replace(SettingDatas(ii).Pno, "'", "''") & "',"
                 sqlStr = sqlStr & "#" & Format(Now, LocaleDateFormat) & "#,"
                 sqlStr = sqlStr & "'" & SettingDatas(ii).SettingData & "');"
