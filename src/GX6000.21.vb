@@ -306,7 +306,9 @@ Partial Public Class GX6000
                     'INSERT CALIBRATION HISTORY
 
                     delKari(OleDb1, ID)
-                    InsertDeviceLog(0, ID, OleDb1, datetimeTmp)
+                    If InsertDeviceLog(0, ID, OleDb1, datetimeTmp) <> 0 Then
+                        Throw New Exception("InsertDeviceLog returned an error.")
+                    End If
 
 
                     ' Read failures do not stop the history record. It is committed,
@@ -367,6 +369,7 @@ Partial Public Class GX6000
         If Not bError Then
             Dim errMessage As String = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message068"), Trim(SerialNumber.Read), CStr(Cradle.SlaveNo))
             g_MainForm.WriteLogList(1, errMessage)
+            errMessage = ""
 
             g_MainForm.RefreshDeviceList()
             Dim tmpResult As Integer
@@ -448,6 +451,7 @@ Partial Public Class GX6000
             If tmpResult <> 0 Then errMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Cradle.SlaveNo))
             tmpResult = LifeStatusRead()
             If tmpResult <> 0 Then errMessage = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(Cradle.SlaveNo))
+            If errMessage <> "" Then g_MainForm.WriteLogList(1, errMessage)
         End If
         datetimeTmp = Now
         Dim tempResult2 As Integer
