@@ -474,7 +474,7 @@ Partial Public Class GX6000
             address = Right("0000" & Hex(loopCount), 4)
             result = SendStrReceiveBin(Cmd, CmdAction, address, Chr(4), Data, IRDA_GETN)
 
-            If result <> 0 Then Return result
+            If result <> 0 Then Throw New IOException("Flash sector read failed: " & result)
 
             ' The file is opened with FileMode.Open, so it must already exist; FlashMemoryDumpRead
             ' creates it with InitializeBinary before the first call here.
@@ -530,8 +530,8 @@ Partial Public Class GX6000
         terminal = 0
         For h As Integer = 0 To IRDA_GETN - 1 Step recsize
             found = False
-            For i As Integer = 0 To recsize - 1
-                If RetStr(i) <> &HFF Then
+            For i As Integer = 0 To Math.Min(recsize, RetStr.Length - h) - 1
+                If RetStr(h + i) <> &HFF Then
                     found = True
                     Exit For
                 End If
