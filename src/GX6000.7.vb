@@ -567,6 +567,9 @@ Partial Public Class GX6000
             strHeader = "R" '汎用 READ
             strRead = ""
             iRet = MakeCmdStrAndSendCmdStr(strCmd, strHeader, strWrite, Chr(4), strRead, 19)
+            If iRet <> 0 Then
+                Return iRet '受信エラー
+            End If
             ' When index 10 holds Chr(21), the ASCII NAK code, the stored value becomes -1 while
             ' the method still returns 0. Callers must test m_CalLimitChekALL for -1 rather than
             ' rely on the return code. A reply shorter than 11 characters makes Substring throw,
@@ -653,6 +656,9 @@ Partial Public Class GX6000
             strHeader = "R" '汎用 READ
             strRead = ""
             iRet = MakeCmdStrAndSendCmdStr(strCmd, strHeader, strWrite, Chr(4), strRead, 19)
+            If iRet <> 0 Then
+                Return iRet '受信エラー
+            End If
             ' Same rule as the calibration-limit read. Chr(21) at index 10 stores -1 and still
             ' returns 0, so m_BumpLimitChekALL must be checked for -1. A reply shorter than 11
             ' characters returns -9.
