@@ -25,8 +25,8 @@ Public Class Other
                         Case 0
                             Os = "Win95"
                         Case 10
-                            Select Case .Version.Revision.ToString
-                                Case "2222A"
+                            Select Case .Version.Build.ToString
+                                Case "2222"
                                     Os = "Win98SE"
                                 Case Else
                                     Os = "Win98"
@@ -1171,7 +1171,7 @@ Public Class Other
     Friend Function CheckGasFullScale_(ByVal Values As String, ByVal FullScale As Single) As String
         ' A numeric Values of -101 gives "-----" here, where CheckGasFullScale gives "OVER".
         ' Values inside 0 to FullScale are returned unchanged.
-        If IsNumeric(Values) AndAlso -101.0 <> FullScale And -101.0 <> CSng(Values) Then
+        If IsNumeric(Values) AndAlso -101.0 <> FullScale AndAlso -101.0 <> CSng(Values) Then
             Return IIf((CSng(Values) >= 0) And (CSng(Values) <= FullScale), Values, "OVER")
         ElseIf -101.0 = FullScale Or (IsNumeric(Values) AndAlso -101.0 = CSng(Values)) Then
             Return "-----"
