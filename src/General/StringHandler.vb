@@ -100,7 +100,7 @@ Namespace General
                     ' characters instead of being replaced.
                     If intStart > 1 AndAlso Mid(strReplace, intStart - 1, 1) = Mid(arSearch(i, 0), 1, 1) Then
                         strReplace = Left(strReplace, intStart - 1) & Mid(strReplace, intStart + 1)
-                        intStart = intStart + Len(arSearch(i, 1)) - 1
+                        intStart = intStart + 1
                     Else
                         ' Every token is two characters long, hence skipping two past the match.
                         strReplace = Left(strReplace, intStart - 1) & arSearch(i, 1) & Mid(strReplace, intStart + 2)
