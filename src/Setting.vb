@@ -892,6 +892,7 @@ Public Class Setting
         Current.WriteValueToIniFile("etc", "Password", strValue, selectFilename)
 
         'Auto
+        strValue = Current.ReadValueFromIniFile("Automatic", "Execution", "", selectFilename)
         Select Case g_Cradles(0).AutoType
             Case 0
                 strValue = "Bump test"
