@@ -109,7 +109,9 @@ Public Class Signal
                 B.Color = Color.White
                 p = New Pen(Color.White, m_FrameWidth)
                 g.DrawArc(p, m_FrameWidth * 4, m_FrameWidth * 4, Me.Width - m_FrameWidth * 4 * 2, Me.Height - m_FrameWidth * 4 * 2, 165, 105)
+                p.Dispose()
             End If
+            B.Dispose()
         Catch ex As Exception
         End Try
     End Sub
