@@ -108,13 +108,14 @@ Partial Public Class frmBRAVANIAConfig
         chkSat.Checked = IIf(str(6) = 1, True, False)
 
         'Date
+        dgvDates.Rows.Clear()
         For row As Integer = 0 To 29
             ' Keys Date1 to Date30 each hold four tab-separated fields: a True/False flag and
             ' three two-digit fields.
             result = ini.ReadValueFromIniFile("Automatic", "Date" & CStr(row + 1), "False" & vbTab & "00" & vbTab & "00" & vbTab & "00", filename)
             ' The row index goes first to fill grid column 0. SDMfileWrite skips that column and
-            ' numbers keys by row position instead. Rows are appended to those already in the
-            ' grid.
+            ' numbers keys by row position instead. Rows already in the grid are cleared before
+            ' loading.
             result = CStr(row) & vbTab & result
             str = Split(result, vbTab)
             dgvDates.Rows.Add(str)
