@@ -389,8 +389,11 @@ Partial Public Class frmBRAVANIAConfig
                 ' The mail settings are sent on every save without a comparison. False selects the
                 ' sender address and True the recipient. Trim removes surrounding spaces first.
                 iRet = poBRAVANIA5.MailSettingWrite(m_mailWrite)
+                If iRet <> 0 Then strErr = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(g_Cradles(0).SlaveNo), "", "")
                 iRet = poBRAVANIA5.MailFromToWrite(False, Trim$(m_FromToWrite.SendFrom))
+                If iRet <> 0 Then strErr = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(g_Cradles(0).SlaveNo), "", "")
                 iRet = poBRAVANIA5.MailFromToWrite(True, Trim$(m_FromToWrite.SendTo))
+                If iRet <> 0 Then strErr = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(g_Cradles(0).SlaveNo), "", "")
 
             End If
 
@@ -420,13 +423,19 @@ Partial Public Class frmBRAVANIAConfig
             ' exception prevents it.
             g_Setting.UpdateBRAVANIACurrentFile()
 
-            ' The function returns 0 whether or not individual writes reported errors.
+            ' The function returns 0 only when no individual write reported an error, which is
+            ' written to the log list.
+            If Not String.IsNullOrEmpty(strErr) Then
+                g_MainForm.WriteLogList(1, strErr)
+                Return -1
+            End If
             Return 0
 
         Catch ex As Exception
             ' Only the exception's message and stack trace are logged. Writes after the one that
             ' threw are not attempted.
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbNewLine & ex.StackTrace)
+            Return -1
         Finally
         End Try
 
