@@ -55,12 +55,14 @@ Partial Public Class frmDevice6000
 
         ' Column 14 is BUMP_DATE; it is hidden when the bump function is off once RefreshDevice
         ' has run.
-        If Not chkBumpFunction.Checked Then
+        If Not chkBumpFunction.Checked AndAlso dgvSensor.ColumnCount > 14 Then
             dgvSensor.Columns(14).Visible = False
         End If
 
         ' This needs at least one row in the grid; if initSensor failed, the grid is empty.
-        dgvSensor.CurrentCell = dgvSensor.Item(1, 0)
+        If dgvSensor.RowCount > 0 AndAlso dgvSensor.ColumnCount > 1 Then
+            dgvSensor.CurrentCell = dgvSensor.Item(1, 0)
+        End If
 
         Me.Icon = New Icon(Application.StartupPath & "\bmp\GX-6000.ico")
         Me.Text = txtHeaderSerialNo.Text
