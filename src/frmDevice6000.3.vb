@@ -3,6 +3,8 @@ Imports System.Data.OleDb
 Partial Public Class frmDevice6000
     Inherits System.Windows.Forms.Form
 
+    Private m_OptionPage As TabPage = Nothing
+
     ''' <summary>
     ''' Loads the IDS record for m_ID, joined with PARAM, into every tab. It then replaces memo and
     ''' operator with those from the newest record of the same serial number.
@@ -56,6 +58,8 @@ Partial Public Class frmDevice6000
             ' hidden rather than given an index.
             If dr.GetValue(dr.GetOrdinal("BUMP_REMINDER_GAS")) IsNot DBNull.Value _
             AndAlso Not dr.GetValue(dr.GetOrdinal("BUMP_REMINDER_GAS")) = -1 Then
+                lblBmpChk.Visible = True
+                cmbBmpChk.Visible = True
                 cmbBmpChk.SelectedIndex = dr.GetValue(dr.GetOrdinal("BUMP_REMINDER_GAS"))
             Else
                 lblBmpChk.Visible = False
@@ -63,6 +67,8 @@ Partial Public Class frmDevice6000
             End If
             If dr.GetValue(dr.GetOrdinal("CAL_REMINDER_GAS")) IsNot DBNull.Value _
             AndAlso Not dr.GetValue(dr.GetOrdinal("CAL_REMINDER_GAS")) = -1 Then
+                lblCalChk.Visible = True
+                cmbCalChk.Visible = True
                 cmbCalChk.SelectedIndex = dr.GetValue(dr.GetOrdinal("CAL_REMINDER_GAS"))
             Else
                 lblCalChk.Visible = False
@@ -113,6 +119,7 @@ Partial Public Class frmDevice6000
             chkDemanZero.Checked = dr.GetValue(dr.GetOrdinal("DEMAND_ZERO"))
             If dr.GetValue(dr.GetOrdinal("PUMP_ONOFF_DISP")) IsNot DBNull.Value _
             AndAlso Not dr.GetValue(dr.GetOrdinal("PUMP_ONOFF_DISP")) = -1 Then
+                chkPumpDisp.Visible = True
                 chkPumpDisp.Checked = dr.GetValue(dr.GetOrdinal("PUMP_ONOFF_DISP"))
             Else
                 chkPumpDisp.Visible = False
@@ -236,7 +243,13 @@ Partial Public Class frmDevice6000
             If v = 0 Then
                 ' Index 4 must be the page that holds the three optional checkboxes. It is dropped
                 ' only when this record supports none of them.
-                tabOption.TabPages.RemoveAt(4)    '' remove the tab
+                If m_OptionPage Is Nothing Then
+                    m_OptionPage = tabOption.TabPages(4)
+                    tabOption.TabPages.RemoveAt(4)    '' remove the tab
+                End If
+            ElseIf m_OptionPage IsNot Nothing Then
+                tabOption.TabPages.Insert(4, m_OptionPage)
+                m_OptionPage = Nothing
             End If
 
             '' Notice: PID infomation needs to be overtaken from LOADED VERSUS
