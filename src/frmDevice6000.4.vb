@@ -409,7 +409,12 @@ Partial Public Class frmDevice6000
 
             ' The comment log is written before the device write starts, so it is recorded
             ' whatever the device result turns out to be.
-            Me.InsertCommentLog()
+            If Me.InsertCommentLog() <> 0 Then
+                g_MainForm.COMCheckControl(True)
+                Dim wMessage As String = g_ClsAppMessage.GetMessage("Message567")  ' コメントのみ変更を保存する失敗メッセージを表示
+                MessageBox.Show(wMessage, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
 
 
             Me.m_fmWaiting = New frmWaiting
@@ -495,6 +500,9 @@ Partial Public Class frmDevice6000
 
             Me.Close()
         Catch wExcept As Exception
+            If Me.m_fmWaiting IsNot Nothing Then
+                Me.m_fmWaiting.Dispose()
+            End If
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, wExcept.Message & vbNewLine & wExcept.StackTrace)
             wMessage = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(wMessage, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
