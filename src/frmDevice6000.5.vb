@@ -829,6 +829,7 @@ Partial Public Class frmDevice6000
             Catch objEx As Exception
                 ' The exception message and stack trace are written to the application log.
                 g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, objEx.Message & vbNewLine & objEx.StackTrace)
+                Return -1
             Finally
                 ' The Finally block runs on every exit, including the early Return -1 paths, where
                 ' the connection was never created, hence the Nothing check.
