@@ -489,31 +489,34 @@ Partial Public Class frmDevice6000
 
             Dim Counter As Integer
             Counter = 0
-            Do
-                l_Line = myAryFilename.ReadLine
-                If l_Line Is Nothing Then
-                    Exit Do
-                End If
+            Try
+                Do
+                    l_Line = myAryFilename.ReadLine
+                    If l_Line Is Nothing Then
+                        Exit Do
+                    End If
 
-                ' Every line must have at least one comma, because element 1 is read
-                ' unconditionally. The file's first field is ignored, and the grid row comes from
-                ' the line's position in the file. Fields after the first are rejoined with
-                ' commas, so an unquoted comma written by export in column 1 survives the round
-                ' trip.
-                l_Array = l_Line.Split(","c)
-                dgvStation.Item(1, Counter).Value = l_Array(1)
-                For l_Vals = 2 To l_Array.Length - 1
-                    dgvStation.Item(1, Counter).Value = dgvStation.Item(1, Counter).Value & "," & l_Array(l_Vals)
-                Next
-                Counter = Counter + 1
-                ' Reading stops after 128 lines, and the grid needs at least that many rows. Extra
-                ' lines are ignored. Rows past the end of a shorter file keep their old values.
-                If Counter > 127 Then
-                    Exit Do
-                End If
+                    ' A line without a comma leaves column 1 of its row empty. The file's first
+                    ' field is ignored, and the grid row comes from
+                    ' the line's position in the file. Fields after the first are rejoined with
+                    ' commas, so an unquoted comma written by export in column 1 survives the round
+                    ' trip.
+                    l_Array = l_Line.Split(","c)
+                    dgvStation.Item(1, Counter).Value = If(l_Array.Length > 1, l_Array(1), "")
+                    For l_Vals = 2 To l_Array.Length - 1
+                        dgvStation.Item(1, Counter).Value = dgvStation.Item(1, Counter).Value & "," & l_Array(l_Vals)
+                    Next
+                    Counter = Counter + 1
+                    ' Reading stops after 128 lines, and the grid needs at least that many rows. Extra
+                    ' lines are ignored. Rows past the end of a shorter file keep their old values.
+                    If Counter > 127 Then
+                        Exit Do
+                    End If
 
-            Loop
-            myAryFilename.Close()
+                Loop
+            Finally
+                myAryFilename.Close()
+            End Try
 
             Dim l_Row As Integer
 
@@ -585,26 +588,29 @@ Partial Public Class frmDevice6000
 
             Dim Counter As Integer
             Counter = 0
-            Do
-                l_Line = myAryFilename.ReadLine
-                If l_Line Is Nothing Then
-                    Exit Do
-                End If
+            Try
+                Do
+                    l_Line = myAryFilename.ReadLine
+                    If l_Line Is Nothing Then
+                        Exit Do
+                    End If
 
-                l_Array = l_Line.Split(","c)
-                dgvUser.Item(1, Counter).Value = l_Array(1)
-                For l_Vals = 2 To l_Array.Length - 1
-                    dgvUser.Item(1, Counter).Value = dgvUser.Item(1, Counter).Value & "," & l_Array(l_Vals)
-                Next
+                    l_Array = l_Line.Split(","c)
+                    dgvUser.Item(1, Counter).Value = If(l_Array.Length > 1, l_Array(1), "")
+                    For l_Vals = 2 To l_Array.Length - 1
+                        dgvUser.Item(1, Counter).Value = dgvUser.Item(1, Counter).Value & "," & l_Array(l_Vals)
+                    Next
 
-                Counter = Counter + 1
-                ' Reading stops after 32 lines, and the grid needs at least that many rows. Extra
-                ' lines are ignored.
-                If Counter > 31 Then
-                    Exit Do
-                End If
-            Loop
-            myAryFilename.Close()
+                    Counter = Counter + 1
+                    ' Reading stops after 32 lines, and the grid needs at least that many rows. Extra
+                    ' lines are ignored.
+                    If Counter > 31 Then
+                        Exit Do
+                    End If
+                Loop
+            Finally
+                myAryFilename.Close()
+            End Try
 
             Dim l_Row As Integer
 
