@@ -441,7 +441,7 @@ Partial Public Class frmDevice6000
                                 End If
 
                                 '-1にし処理回数を一回にする
-                                m_dgvSensorOrgStr = -1
+                                If e.Cancel = False Then m_dgvSensorOrgStr = -1
 
                             ' The alarm buzzer column is accepted as typed, with no check.
                             Case 14 'Alarm buz
