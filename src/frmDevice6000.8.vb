@@ -67,6 +67,7 @@ Partial Public Class frmDevice6000
         ElseIf sender.CurrentCell.ColumnIndex >= 1 And sender.CurrentCell.ColumnIndex <= 5 Then
             Me.cmbSensor.Visible = False
             Me.cmbSensorOnOff.Visible = False
+            Me.cmbUnit.Visible = False
 
             mCol = Me.dgvSensor.CurrentCell.ColumnIndex
             mRow = Me.dgvSensor.CurrentCell.RowIndex
@@ -137,6 +138,7 @@ Partial Public Class frmDevice6000
             ' The cast assumes every editable cell in this grid uses a text box editor. Any other
             ' editing control throws here.
             Dim q1 As TextBox = CType(e.Control, TextBox)
+            RemoveHandler q1.Validating, AddressOf Me.dgvSensor_Validating
             AddHandler q1.Validating, AddressOf Me.dgvSensor_Validating
         End If
     End Sub
@@ -453,9 +455,9 @@ Partial Public Class frmDevice6000
                     End If
 
                     If Me.dgvSensor("ALARMisL", GasNo).Value = False Then
-                        WarningAlarm = Me.dgvSensor("ALARM", GasNo).Value * Me.dgvSensor("FACTOR", GasNo).Value
+                        MaxProof = Me.dgvSensor("ALARM", GasNo).Value * Me.dgvSensor("FACTOR", GasNo).Value
                     Else
-                        WarningAlarm = Me.dgvSensor("ALARM", GasNo).Value
+                        MaxProof = Me.dgvSensor("ALARM", GasNo).Value
                     End If
 
                     If WarningAlarm > MaxProof Then
