@@ -227,7 +227,7 @@ Partial Public Class frmDevice6000
                                 gAlarm = dat * dgvSensor("FACTOR", Gas).Value
                                 If gAlarm > gUnitFullScale Then gAlarm = gUnitFullScale
                             Else
-                                If dat > dgvSensor("FULL_SCALE", Gas).Value Then Exit Function
+                                If dat > dgvSensor("FULL_SCALE_l", Gas).Value Then Exit Function
                                 gAlarm = dat
                             End If
                         Else
