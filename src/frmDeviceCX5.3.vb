@@ -237,7 +237,11 @@ Partial Public Class frmDeviceCX5
             '// Modified 2008.04.08(e) 
             Windows.Forms.Cursor.Current = Cursors.WaitCursor
             '2016.08.11 Add Comment Log
-            Me.InsertCommentLog()
+            If Me.InsertCommentLog() <> 0 Then
+                msg = g_ClsAppMessage.GetMessage("Message567")
+                MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                Exit Sub
+            End If
 
             '2017.03.24 
             m_fmWaiting = New frmWaiting
@@ -329,6 +333,9 @@ Partial Public Class frmDeviceCX5
         Catch ex As Exception
             ' The timer is already off, so a failure here is not retried automatically and the
             ' dialog stays open.
+            If m_fmWaiting IsNot Nothing Then
+                m_fmWaiting.Dispose()
+            End If
             g_AppLog.WriteLine(EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
             msg = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
