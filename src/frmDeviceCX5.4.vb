@@ -437,6 +437,7 @@ Partial Public Class frmDeviceCX5
 			
 		Catch excpt As Exception
 			g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, excpt.Message & vbCrLf & excpt.StackTrace)
+			SettingDeviceAndInsertDeviceLog = -1
 		Finally
 			If Not db Is Nothing Then
 				db.Disconnect()
