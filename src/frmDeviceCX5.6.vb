@@ -401,7 +401,7 @@ Partial Public Class frmDeviceCX5
     ''' and alarm are reset to the pattern defaults (L-H 19.5/23.5, L-LL 19.5/18, H-HH 5/10),
     ''' formatted with the row's POINT. This handler does not set m_IsModify itself.
     ''' </summary>
-    Private Sub rdoOXYCheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdoH_HH.CheckedChanged
+    Private Sub rdoOXYCheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles rdoH_HH.CheckedChanged, rdoL_H.CheckedChanged, rdoL_LL.CheckedChanged
 
         Dim mRow As Integer = 1
         If Not m_DoneFormLoad Then Exit Sub
