@@ -40,8 +40,8 @@ Partial Public Class frmDeviceCX5
         RefreshDevice() 'with g_devices, selected item device
         initSensor()
         ' This needs at least one row from initSensor. If the load failed in the Catch, the grid
-        ' is empty and this line throws.
-        dgvSensor.CurrentCell = dgvSensor.Item(1, 0)
+        ' is empty and no cell is selected.
+        If dgvSensor.Rows.Count > 0 Then dgvSensor.CurrentCell = dgvSensor.Item(1, 0)
 
         Me.Icon = New Icon(Application.StartupPath + "\bmp\CX5.ico")
         Me.Text = txtHeaderSerialNo.Text
@@ -136,7 +136,7 @@ Partial Public Class frmDeviceCX5
                 str(4) = g_ClsOther.GasValueAtFormat(CSng(drGas.GetValue(I * FIELD_SIZE + 8)), drGas.GetValue(I * FIELD_SIZE + 2)) 'TWA
                 ' For an empty slot, -121 is formatted instead of the stored auto-cal value and
                 ' calibration date.
-                If drGas.GetValue(I * FIELD_SIZE) = "---" Then
+                If str(0) = "---(---)" Then
                     str(5) = g_ClsOther.GasValueAtFormat(-121, drGas.GetValue(I * FIELD_SIZE + 2)) 'AutoCal
                     str(6) = g_ClsOther.GasValueAtFormat(-121, drGas.GetValue(I * FIELD_SIZE + 2)) 'Last Calibration Date
                 Else
@@ -152,7 +152,7 @@ Partial Public Class frmDeviceCX5
                 str(12) = drGas.GetValue(I * FIELD_SIZE + 0) 'Gas name
                 ' The third row (I = 2) always gets the placeholder bump date, whatever the
                 ' database holds.
-                If drGas.GetValue(I * FIELD_SIZE) = "---" Or I = 2 Then
+                If str(0) = "---(---)" Or I = 2 Then
                     str(13) = g_ClsOther.GasValueAtFormat(-121, drGas.GetValue(I * FIELD_SIZE + 2)) 'Last Bump Test Date
                 Else
                     str(13) = Format(drGas.GetValue(I * FIELD_SIZE + 12), "G") 'Last Bump Test Date
