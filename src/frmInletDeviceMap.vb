@@ -524,6 +524,7 @@ Public Class frmInletDeviceMap
 
             If ret <> 0 Then
                 msg = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message573"), CStr(g_Cradles(0).SlaveNo), "", "")
+                Windows.Forms.MessageBox.Show(msg, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If
 
             ' Switching a cylinder changes which cylinders count, so expiration is checked and
