@@ -272,11 +272,13 @@ Partial Public Class frmLog
 
                 ' FileMode.Create replaces an existing file, and the dialog has already asked
                 ' before overwriting.
-                Dim stmO2File As New FileStream(dlgSave.FileName, FileMode.Create)
-                ' Encoding.Default writes in the system ANSI code page.
-                Dim stswO2File As New StreamWriter(stmO2File, System.Text.Encoding.Default)
-                stswO2File.Write(strData)
-                stswO2File.Close()
+                Using stmO2File As New FileStream(dlgSave.FileName, FileMode.Create)
+                    ' Encoding.Default writes in the system ANSI code page.
+                    Using stswO2File As New StreamWriter(stmO2File, System.Text.Encoding.Default)
+                        stswO2File.Write(strData)
+                        stswO2File.Close()
+                    End Using
+                End Using
             End If
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
@@ -328,19 +330,25 @@ Partial Public Class frmLog
     End Function
 
     Private Sub pdcHistory_Print(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+        Dim fntHeaderTInt As Font = Nothing
+        Dim fntHeaderDInt As Font = Nothing
+        Dim fntData As Font = Nothing
+        Dim Red As SolidBrush = Nothing
+        Dim penLine As Pen = Nothing
+        Dim penOut As Pen = Nothing
         Try
-            Dim fntHeaderTInt As New Font(SystemInformation.MenuFont.Name, 14, FontStyle.Bold)
-            Dim fntHeaderDInt As New Font(SystemInformation.MenuFont.Name, 11, FontStyle.Bold)
+            fntHeaderTInt = New Font(SystemInformation.MenuFont.Name, 14, FontStyle.Bold)
+            fntHeaderDInt = New Font(SystemInformation.MenuFont.Name, 11, FontStyle.Bold)
             Dim fntFSize As Single
             If lvwHistory.Columns.Count > 7 Then   ' Change font for many columns.
                 fntFSize = 8.0
             Else
                 fntFSize = m_fntNormalSize
             End If
-            Dim fntData As New Font(Font.Name, fntFSize, FontStyle.Regular)
-            Dim Red As New SolidBrush(Color.Black)
-            Dim penLine As New Pen(Color.Black, 1)
-            Dim penOut As New Pen(Color.Black, 2)
+            fntData = New Font(Font.Name, fntFSize, FontStyle.Regular)
+            Red = New SolidBrush(Color.Black)
+            penLine = New Pen(Color.Black, 1)
+            penOut = New Pen(Color.Black, 2)
 
             ' Initial in first
             Dim inp1Column As Integer
@@ -514,6 +522,13 @@ Partial Public Class frmLog
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
             Dim strMessage As String = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(strMessage, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If fntHeaderTInt IsNot Nothing Then fntHeaderTInt.Dispose()
+            If fntHeaderDInt IsNot Nothing Then fntHeaderDInt.Dispose()
+            If fntData IsNot Nothing Then fntData.Dispose()
+            If Red IsNot Nothing Then Red.Dispose()
+            If penLine IsNot Nothing Then penLine.Dispose()
+            If penOut IsNot Nothing Then penOut.Dispose()
         End Try
     End Sub
 
