@@ -85,7 +85,7 @@ Partial Public Class frmLog
                     PrintMessage1 = ""
                     If Not tvwHistory.SelectedNode.Parent Is Nothing Then
                         If tvwHistory.SelectedNode.Parent.ImageIndex = 2 Then
-                            PrintMessage1 = tvwHistory.Parent.Text
+                            PrintMessage1 = tvwHistory.SelectedNode.Parent.Text
                         End If
                     End If
 
@@ -551,6 +551,12 @@ Partial Public Class frmLog
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message + vbCrLf + ex.StackTrace)
             MsgStr = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(MsgStr, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Finally
+            If Not fntTitle Is Nothing Then fntTitle.Dispose()
+            If Not fntPage Is Nothing Then fntPage.Dispose()
+            If Not bshFore Is Nothing Then bshFore.Dispose()
+            If Not penPrint Is Nothing Then penPrint.Dispose()
+            If Not penLine Is Nothing Then penLine.Dispose()
         End Try
     End Sub
 
@@ -623,5 +629,8 @@ Partial Public Class frmLog
         y = y + fntLogStrCalTest.GetHeight(e.Graphics) * 2
         ' The rule sits two font heights below the label row, under the column names.
         e.Graphics.DrawLine(penLine, e.MarginBounds.Left, y, e.MarginBounds.Right, y)
+        bshFore.Dispose()
+        penLine.Dispose()
+        fntSpace.Dispose()
     End Sub
 End Class
