@@ -190,6 +190,7 @@ Partial Public Class frmLog
 				' result end without deleting.
 				selectedResult = ClsFrmPassword.ShowDialog
 				If selectedResult = DialogResult.Cancel Then
+					ClsFrmPassword.Dispose()
 					Exit Sub
 				ElseIf selectedResult = Windows.Forms.DialogResult.Yes Then
 					blnPassword = True
