@@ -278,11 +278,13 @@ Partial Public Class frmLog
                         Case 4 'Interval Data
                             '———————————————————————————————Log Head————————————————————————————————
                             'delete log heade
-                            sqlA = "DELETE" ' Deleting LOG_HEAD
-                            sqlA = sqlA & " FROM LOG_HEAD"
-                            sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =2"
-                            Call getTrendFolder(myConnection, sqlA, c_strPathS)
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                            If l_seqno <> "" Then
+                                sqlA = "DELETE" ' Deleting LOG_HEAD
+                                sqlA = sqlA & " FROM LOG_HEAD"
+                                sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =2"
+                                Call getTrendFolder(myConnection, sqlA, c_strPathS)
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
+                            End If
 
                         Case 3 'Interval Events Data
                             '———————————————————————————————Log Head————————————————————————————————
@@ -445,6 +447,7 @@ Partial Public Class frmLog
                             sqlA = sqlA & " FROM LOG_HEAD"
                             sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =9"
                             sqlA = sqlA & " AND DATES >= #" & Format(New Date(l_SerialNo.Substring(0, 4), l_SerialNo.Substring(5, 2), 1), "s").Substring(0, 10) & "# AND DATES < #" & Format(New Date(l_SerialNo.Substring(0, 4), l_SerialNo.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
+                            Call getTrendFolder(myConnection, sqlA, c_strPathS)
                             l_RowCount = myConnection.ExecuteSql(sqlA)
                             '———————————————————————————————CHANGE HISTORY————————————————————————————————
 
