@@ -75,7 +75,11 @@ Partial Public Class frmLog
                 Dim dlgRes As DialogResult
                 Dim isAdmin As Boolean
                 frmPassword = New frmPassword
-                dlgRes = frmPassword.ShowDialog()
+                Try
+                    dlgRes = frmPassword.ShowDialog()
+                Finally
+                    frmPassword.Dispose()
+                End Try
                 If dlgRes = Windows.Forms.DialogResult.Cancel Then
                     Exit Try
                 ElseIf dlgRes = Windows.Forms.DialogResult.Yes Then
@@ -83,7 +87,6 @@ Partial Public Class frmLog
                 Else
                     isAdmin = False
                 End If
-                frmPassword.Dispose()
 
                 strMsg = g_ClsAppMessage.GetMessage("Message014")
                 ' Cancel at this confirmation leaves the entry untouched.
