@@ -118,7 +118,7 @@ Partial Public Class frmLog
               End Select
             End If
 
-          Case 3, 4, 5, 6, 7, 12, 14, 16, 18, 23, 28
+          Case 3, 4, 5, 6, 7, 12, 14, 16, 18, 20, 23, 28
             If selNode Is Nothing Then
               iDeleteLevel = 4
             Else
@@ -400,6 +400,7 @@ Partial Public Class frmLog
               sSql = "DELETE"
               sSql = sSql & " FROM SNAPSHOT"
               sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
+              sSql = sSql & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE [NAMES] LIKE 'BNZ%')"
               oOleDbCon.ExecuteSql(sSql)
 
             Case 28 'BenZene
@@ -411,6 +412,7 @@ Partial Public Class frmLog
               sSql = "DELETE"
               sSql = sSql & " FROM SNAPSHOT"
               sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
+              sSql = sSql & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE [NAMES] LIKE 'SS%')"
               oOleDbCon.ExecuteSql(sSql)
 
             Case 18 'Leak Test
@@ -471,6 +473,7 @@ Partial Public Class frmLog
               sSql = "DELETE"
               sSql = sSql & " FROM INTERVAL_EVENT"
               sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ") "
+              sSql = sSql & " AND BASEDATE >= #" & Format(New Date(CInt(sDelName.Substring(0, 4)), CInt(sDelName.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND BASEDATE < #" & Format(New Date(CInt(sDelName.Substring(0, 4)), CInt(sDelName.Substring(5, 2)), 1).AddMonths(1), "s").Substring(0, 10) & "#"
               oOleDbCon.ExecuteSql(sSql)
 
             Case 5 'Calibration
@@ -549,6 +552,8 @@ Partial Public Class frmLog
               sSql = "DELETE"
               sSql = sSql & " FROM SNAPSHOT"
               sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ") "
+              sSql = sSql & " AND DATES >= #" & Format(New Date(CInt(sDelName.Substring(0, 4)), CInt(sDelName.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND DATES < #" & Format(New Date(CInt(sDelName.Substring(0, 4)), CInt(sDelName.Substring(5, 2)), 1).AddMonths(1), "s").Substring(0, 10) & "#"
+              sSql = sSql & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE [NAMES] LIKE 'BNZ%')"
               oOleDbCon.ExecuteSql(sSql)
 
             Case 28  'BenZene
@@ -573,6 +578,7 @@ Partial Public Class frmLog
               sSql = "DELETE"
               sSql = sSql & " FROM LEAK"
               sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ") "
+              sSql = sSql & " AND DATES >= #" & Format(New Date(CInt(sDelName.Substring(0, 4)), CInt(sDelName.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND DATES < #" & Format(New Date(CInt(sDelName.Substring(0, 4)), CInt(sDelName.Substring(5, 2)), 1).AddMonths(1), "s").Substring(0, 10) & "#"
               oOleDbCon.ExecuteSql(sSql)
 
             Case 20 'User Setting
@@ -1021,7 +1027,7 @@ Partial Public Class frmLog
             sSql = "DELETE"
             sSql = sSql & " FROM SNAPSHOT"
             sSql = sSql & " WHERE "
-            sSql = sSql & " DATES >= #" & Format(sTimeValue3, "G") & "# AND DATES <= #" & Format(sTimeValue2, "G") & "#"
+            sSql = sSql & " DATES >= #" & Format(sTimeValue3, "s").Replace("T", " ") & "# AND DATES <= #" & Format(sTimeValue2, "s").Replace("T", " ") & "#"
             sSql = sSql & " AND RELNO IN (SELECT SEQNO FROM LOG_HEAD WHERE [NAMES] LIKE 'SS%')"
             oOleDbCon.ExecuteSql(sSql)
             sSql = "DELETE"
