@@ -23,6 +23,7 @@ Partial Public Class frmLog
         Dim sVal As String
         Dim sColVal As String
         Dim sSerialNo As String
+        Dim bTreeUpdating As Boolean = False
 
         Try
 
@@ -507,6 +508,7 @@ Partial Public Class frmLog
             Dim oDR As System.Data.Common.DbDataReader = OleDbCon.SelectSql(sSQL)
 
             tvwHistory.BeginUpdate()
+            bTreeUpdating = True
             tvwHistory.Nodes.Clear()
             ' MODEL is read only to pick the serial-number icon and never becomes a tree level.
             ' Because it is part of DISTINCT, a serial number logged under two models yields
@@ -648,11 +650,13 @@ Partial Public Class frmLog
             Loop
 
             oDR.Close()
-            tvwHistory.EndUpdate()
 
         Finally
-            ' Runs whether the query and tree build succeed or throw, so an opened connection is
-            ' released either way.
+            ' Runs whether the query and tree build succeed or throw, so the tree redraws again and
+            ' an opened connection is released either way.
+            If bTreeUpdating Then
+                tvwHistory.EndUpdate()
+            End If
             If Not OleDbCon Is Nothing Then
                 OleDbCon.Disconnect()
             End If
