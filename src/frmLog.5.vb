@@ -180,6 +180,7 @@ Partial Public Class frmLog
 
             m_DoNotExec = False
         Catch ex As Exception
+            m_DoNotExec = False
 
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & ControlChars.NewLine & ex.StackTrace)
 
@@ -223,6 +224,7 @@ Partial Public Class frmLog
             strErrorMessage = g_ClsAppMessage.GetMessage("Message000")
             Windows.Forms.MessageBox.Show(strErrorMessage, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
 
+            m_DoNotExec = False
             Exit Sub
 
         End Try
