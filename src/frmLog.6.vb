@@ -887,8 +887,10 @@ Partial Public Class frmLog
                         objListViewItem.SubItems.Add("")
 
                     End If
-                    objListViewItem.SubItems.Add(objRST.GetValue(intTargetColumn))
-                    objListViewItem.SubItems.Add(objRST.GetValue(intLogNoColumn))
+                    If lngLogType <> 10 Or lngMax > 0 Then
+                        objListViewItem.SubItems.Add(objRST.GetValue(intTargetColumn))
+                        objListViewItem.SubItems.Add(objRST.GetValue(intLogNoColumn))
+                    End If
 
                 End While
                 objRST.Close()
