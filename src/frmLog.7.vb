@@ -83,8 +83,8 @@ Partial Public Class frmLog
                     End If
                     ' Column 12 is PROCESS_ERR in both SELECT lists, so the list-view constant
                     ' happens to line up with it. Reordering either SELECT breaks this read.
-                    ' PROCESS_ERR of the last row read is what the result check below sees.
-                    errLogNo = CInt(dr1.GetValue(LVM_HISTORY_LOGNO_COL))
+                    ' A nonzero PROCESS_ERR replaces any gas error code collected above.
+                    If CInt(dr1.GetValue(LVM_HISTORY_LOGNO_COL)) <> 0 Then errLogNo = CInt(dr1.GetValue(LVM_HISTORY_LOGNO_COL))
                 Loop
                 If errLogNo <> 0 Then
                     SimpleJudge = errLogNo
@@ -138,7 +138,7 @@ Partial Public Class frmLog
                             End Select
                         End If
                     Next
-                    errLogNo = CInt(dr1.GetValue(LVM_HISTORY_LOGNO_COL))
+                    If CInt(dr1.GetValue(LVM_HISTORY_LOGNO_COL)) <> 0 Then errLogNo = CInt(dr1.GetValue(LVM_HISTORY_LOGNO_COL))
                 Loop
                 If errLogNo <> 0 Then
                     SimpleJudge = errLogNo
