@@ -992,7 +992,7 @@ Partial Public Class frmLog
 								itmX = lhdHeader.lvwSensor.Items.Add(adoRcv.GetValue(SENSORCOL) & "(" & Format(adoRcv.GetValue(FULL_SCALECOL), g_ClsOther.GasValueFormat(CInt(adoRcv.GetValue(POINTCOL)))) & adoRcv.GetValue(UNITCOL) & ")" & Pass) 'Sensor Name
 
 								'Before Cal Actual Value
-								itmX.SubItems.Add(g_ClsOther.RangeFormat(CSng(adoRcv.GetValue(BEFORE_CALCOL)), CInt(adoRcv.GetValue(POINTCOL)), CSng(adoRcv.GetValue(FULL_SCALECOL)), CInt(adoRcv.GetValue(POINTLCOL)), CSng(adoRcv.GetValue(FULL_LCOL)), CInt(adoRcv.GetValue(LOFLAGCOL) And 1), CStr(adoRcv.GetValue(UNITCOL)), CStr(adoRcv.GetValue(UNIT_LCOL)), ""))
+								itmX.SubItems.Add(g_ClsOther.RangeFormat(CSng(adoRcv.GetValue(BEFORE_CALCOL)), CInt(adoRcv.GetValue(POINTCOL)), CSng(adoRcv.GetValue(FULL_SCALECOL)), CInt(POINT_L), FULL_L, CInt(adoRcv.GetValue(LOFLAGCOL) And 1), CStr(adoRcv.GetValue(UNITCOL)), UNIT_L, ""))
 								' A nonzero JUDGE decides the result. A value of 2 adds the after
 								' value and PASS. A value of 1 adds FAIL and counts a failure. Any
 								' other nonzero value adds no result cells. When JUDGE is null or
@@ -1000,7 +1000,7 @@ Partial Public Class frmLog
 								If Not adoRcv.GetValue(JUDGECOL) Is System.DBNull.Value AndAlso adoRcv.GetValue(JUDGECOL) <> 0 Then
 									If adoRcv.GetValue(JUDGECOL) = 2 Then
 										'After Cal Value
-										itmX.SubItems.Add(g_ClsOther.RangeFormat(CSng(adoRcv.GetValue(AFTER_CALCOL)), CInt(adoRcv.GetValue(POINTCOL)), CSng(adoRcv.GetValue(FULL_SCALECOL)), CInt(adoRcv.GetValue(POINTLCOL)), CSng(adoRcv.GetValue(FULL_LCOL)), CInt(adoRcv.GetValue(LOFLAGCOL) And 2), CStr(adoRcv.GetValue(UNITCOL)), CStr(adoRcv.GetValue(UNIT_LCOL)), ""))
+										itmX.SubItems.Add(g_ClsOther.RangeFormat(CSng(adoRcv.GetValue(AFTER_CALCOL)), CInt(adoRcv.GetValue(POINTCOL)), CSng(adoRcv.GetValue(FULL_SCALECOL)), CInt(POINT_L), FULL_L, CInt(adoRcv.GetValue(LOFLAGCOL) And 2), CStr(adoRcv.GetValue(UNITCOL)), UNIT_L, ""))
 										itmX.SubItems.Add("PASS")
 									ElseIf adoRcv.GetValue(JUDGECOL) = 1 Then
 										itmX.SubItems.Add("---")
@@ -1022,7 +1022,7 @@ Partial Public Class frmLog
 										i2 = i2 + 1
 									Else
 										'After Cal Value
-										itmX.SubItems.Add(g_ClsOther.RangeFormat(CSng(adoRcv.GetValue(AFTER_CALCOL)), CInt(adoRcv.GetValue(POINTCOL)), CSng(adoRcv.GetValue(FULL_SCALECOL)), CInt(adoRcv.GetValue(POINTLCOL)), CSng(adoRcv.GetValue(FULL_LCOL)), CInt(adoRcv.GetValue(LOFLAGCOL) And 2), CStr(adoRcv.GetValue(UNITCOL)), CStr(adoRcv.GetValue(UNIT_LCOL)), ""))
+										itmX.SubItems.Add(g_ClsOther.RangeFormat(CSng(adoRcv.GetValue(AFTER_CALCOL)), CInt(adoRcv.GetValue(POINTCOL)), CSng(adoRcv.GetValue(FULL_SCALECOL)), CInt(POINT_L), FULL_L, CInt(adoRcv.GetValue(LOFLAGCOL) And 2), CStr(adoRcv.GetValue(UNITCOL)), UNIT_L, ""))
 										itmX.SubItems.Add("PASS")
 									End If
 								End If
@@ -1054,14 +1054,14 @@ Partial Public Class frmLog
 								If LOFLAG = -101 Then
 									s = "*"
 								Else
-									s = g_ClsOther.RangeFormat(CSng(adoRcv.GetValue(WARNINGCOL)), CInt(adoRcv.GetValue(POINTCOL)), CSng(adoRcv.GetValue(FULL_SCALECOL)), CInt(adoRcv.GetValue(POINTLCOL)), CSng(adoRcv.GetValue(FULL_LCOL)), LOFLAG And 1, CStr(adoRcv.GetValue(UNITCOL)), CStr(adoRcv.GetValue(UNIT_LCOL)), "")
+									s = g_ClsOther.RangeFormat(CSng(adoRcv.GetValue(WARNINGCOL)), CInt(adoRcv.GetValue(POINTCOL)), CSng(adoRcv.GetValue(FULL_SCALECOL)), CInt(POINT_L), FULL_L, LOFLAG And 1, CStr(adoRcv.GetValue(UNITCOL)), UNIT_L, "")
 								End If
 								itmX.SubItems.Add(s)
 
 								If LOFLAG = -101 Then
 									s = "*"
 								Else
-									s = g_ClsOther.RangeFormat(CSng(adoRcv.GetValue(ALARMCOL)), CInt(adoRcv.GetValue(POINTCOL)), CSng(adoRcv.GetValue(FULL_SCALECOL)), CInt(adoRcv.GetValue(POINTLCOL)), CSng(adoRcv.GetValue(FULL_LCOL)), LOFLAG And 2, CStr(adoRcv.GetValue(UNITCOL)), CStr(adoRcv.GetValue(UNIT_LCOL)), "")
+									s = g_ClsOther.RangeFormat(CSng(adoRcv.GetValue(ALARMCOL)), CInt(adoRcv.GetValue(POINTCOL)), CSng(adoRcv.GetValue(FULL_SCALECOL)), CInt(POINT_L), FULL_L, LOFLAG And 2, CStr(adoRcv.GetValue(UNITCOL)), UNIT_L, "")
 								End If
 
 								itmX.SubItems.Add(s)
@@ -1146,16 +1146,17 @@ Partial Public Class frmLog
 						ElseIf LogType = 4 Or LogType = 7 Then
 							Dim pStrTmp As String
 							Dim pStrTmp1 As String
-							pStrTmp = lhdHeader.lvwSensor.Items(0).SubItems(3).Text
-							pStrTmp1 = lhdHeader.lvwSensor.Items(lhdHeader.lvwSensor.Items.Count - 1).SubItems(3).Text
+							Dim pIdx As Integer = If(LogType = 7, 2, 3)
+							pStrTmp = lhdHeader.lvwSensor.Items(0).SubItems(pIdx).Text
+							pStrTmp1 = lhdHeader.lvwSensor.Items(lhdHeader.lvwSensor.Items.Count - 1).SubItems(pIdx).Text
 							Dim pSngVal As Single
 							' Val reads only the leading number, so "12.5ppm" gives 12.5, while
 							' "---" or "*****" gives 0. Cells are copied only when this value is
 							' nonzero.
 							pSngVal = CSng(Val(pStrTmp1))
 							If pSngVal <> 0 Then
-								lhdHeader.lvwSensor.Items(0).SubItems(3).Text = pStrTmp1
-								lhdHeader.lvwSensor.Items(0).SubItems(5).Text = lhdHeader.lvwSensor.Items(lhdHeader.lvwSensor.Items.Count - 1).SubItems(5).Text
+								lhdHeader.lvwSensor.Items(0).SubItems(pIdx).Text = pStrTmp1
+								lhdHeader.lvwSensor.Items(0).SubItems(pIdx + 2).Text = lhdHeader.lvwSensor.Items(lhdHeader.lvwSensor.Items.Count - 1).SubItems(pIdx + 2).Text
 							End If
 						End If
 						lhdHeader.lvwSensor.Items.RemoveAt((lhdHeader.lvwSensor.Items.Count - 1))
