@@ -231,6 +231,7 @@ Partial Public Class frmMain
         For i As Integer = 0 To g_Cradles.Count - 1
             cradle = g_Cradles(i)
             Dim status As BaseCradle.EnumBRAVANIAStatus = cradle.CradleStatus
+            sMsg = ""
             Select Case status
                 Case BaseCradle.EnumBRAVANIAStatus.FailBattery
                     sMsg = g_ClsStringHandler.FormatMessage(g_ClsAppMessage.GetMessage("Message647"), cradle.SlaveNo, g_ClsAppMessage.GetMessage("String355"), "")
@@ -255,6 +256,7 @@ Partial Public Class frmMain
         For i As Integer = 0 To g_Cradles.Count - 1
             cradle = g_Cradles(i)
             substatus = cradle.SubStatus
+            sMsg = ""
             Select Case substatus
                 Case BaseCradle.EnumBRAVANIASubStatus.Screw_Remove
                     ' Message673 is logged only for the same detector whose serial was recorded at
