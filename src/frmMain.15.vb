@@ -455,10 +455,10 @@ Partial Public Class frmMain
         ' frmTmp exists only to obtain the frmStatus type for the lookup.
         Dim frmTmp As New frmStatus
         Dim frm As frmStatus = g_ClsOther.GetOwnedFormByType(Me, frmTmp.GetType)
+        frmTmp.Dispose()
+        frmTmp = Nothing
         Dim str As String
         If Not frm Is Nothing Then
-            frmTmp.Dispose()
-            frmTmp = Nothing
             If type = 1 Then
                 str = g_ClsAppMessage.GetMessage("String100")
             ElseIf type = 2 Then
