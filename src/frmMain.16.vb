@@ -177,6 +177,7 @@ Partial Public Class frmMain
         '   Side effect: None
         '   Date: #12/28/2007#
         '***************************************************************************
+        Dim leaveToStandby As Boolean = False
         Try
             Const allowOneOwnedForm As Integer = 0
             Dim msg As String
@@ -213,7 +214,8 @@ Partial Public Class frmMain
                     waitingDialog.Dispose()
                     waitingDialog = Nothing
                     ' Polling stops before the password dialog. The outer Finally puts Status back
-                    ' to STANDBY on every exit, including a cancelled password or an error.
+                    ' to STANDBY on every exit from here on, including a cancelled password or an error.
+                    leaveToStandby = True
                     Status = EnumStatus.POLLING_STOPPED
 
                     Dim drRtn As DialogResult
@@ -225,6 +227,7 @@ Partial Public Class frmMain
                     End If
                     PCTHWpassword.Dispose()
                 End If
+                leaveToStandby = True
                 Dim bravaniaConfig As New frmBRAVANIAConfig
                 AddOwnedForm(bravaniaConfig)
                 If bravaniaConfig.ShowDialog = Windows.Forms.DialogResult.OK Then
@@ -244,7 +247,9 @@ Partial Public Class frmMain
 
         Finally
             ' Return to standby when leaving the BRAVANIA configuration.
-            Status = EnumStatus.STANDBY
+            If leaveToStandby Then
+                Status = EnumStatus.STANDBY
+            End If
         End Try
 
     End Sub
