@@ -681,12 +681,15 @@ Partial Public Class frmMain
             strSql += " FROM IDS"
             ' MAX(ID)+1 is DBNull when IDS has no rows, so numbering starts at 1. Otherwise, a
             ' highest ID of 41 gives 42.
-            If clsOleDbCon.SelectSqlScalar(strSql) Is System.DBNull.Value Then
-                g_deviceID = 1
-            Else
-                g_deviceID = CInt(clsOleDbCon.SelectSqlScalar(strSql))
-            End If
-            clsOleDbCon.Disconnect()
+            Try
+                If clsOleDbCon.SelectSqlScalar(strSql) Is System.DBNull.Value Then
+                    g_deviceID = 1
+                Else
+                    g_deviceID = CInt(clsOleDbCon.SelectSqlScalar(strSql))
+                End If
+            Finally
+                clsOleDbCon.Disconnect()
+            End Try
 
             Call RefreshDeviceList()
 
