@@ -192,6 +192,7 @@ Partial Public Class frmMain
                 Dim frmPass As frmPassword = New frmPassword
                 Dim dlgPass As DialogResult = frmPass.ShowDialog
                 If dlgPass = Windows.Forms.DialogResult.Cancel Then
+                    frmPass.Dispose()
                     Exit Sub
                 ElseIf dlgPass = Windows.Forms.DialogResult.Yes Then
                     frmPass.Dispose()
