@@ -14,6 +14,7 @@ Partial Public Class frmMain
     ''' kept across the rebuild by serial number, and any exception ends in the outer Catch.
     ''' </summary>
     Public Sub RefreshDeviceList_()
+        Dim bUpdating As Boolean = False
         Try
             Dim selected As New ArrayList
             Dim i As Integer
@@ -28,6 +29,7 @@ Partial Public Class frmMain
             Next
 
             Me.lvwDevice.BeginUpdate()
+            bUpdating = True
             Me.lvwDevice.Items.Clear()
             Dim db As OleDbCon = Nothing
             Dim rs As System.Data.Common.DbDataReader
@@ -181,7 +183,7 @@ Partial Public Class frmMain
                 strSQL = strSQL & "  FROM IDS AS QD"
                 strSQL = strSQL & "  INNER JOIN "
                 strSQL = strSQL & "  (SELECT SERIALNO, MAX(LOAD_DATE) AS MAX_LOAD_DATE FROM IDS GROUP BY SERIALNO) AS QD2 "
-                strSQL = strSQL & "  ON QD.LOAD_DATE = QD2.MAX_LOAD_DATE"
+                strSQL = strSQL & "  ON (QD.LOAD_DATE = QD2.MAX_LOAD_DATE AND QD.SERIALNO = QD2.SERIALNO)"
                 strSQL = strSQL & "  GROUP BY QD.SERIALNO) AS IDS2 "
 
                 strSQL = strSQL & " WHERE "
@@ -240,7 +242,7 @@ Partial Public Class frmMain
                 strSQL = strSQL & "  FROM IDS AS QD"
                 strSQL = strSQL & "  INNER JOIN "
                 strSQL = strSQL & "  (SELECT SERIALNO, MAX(LOAD_DATE) AS MAX_LOAD_DATE FROM IDS GROUP BY SERIALNO) AS QD2 "
-                strSQL = strSQL & "  ON QD.LOAD_DATE = QD2.MAX_LOAD_DATE"
+                strSQL = strSQL & "  ON (QD.LOAD_DATE = QD2.MAX_LOAD_DATE AND QD.SERIALNO = QD2.SERIALNO)"
                 strSQL = strSQL & "  GROUP BY QD.SERIALNO) AS IDS2 "
 
                 strSQL = strSQL & " WHERE "
@@ -671,7 +673,7 @@ Partial Public Class frmMain
                     ' Cradles whose slave number is not among the docked rows get a row of their
                     ' own, so empty cradles appear too. The loop runs from 1 to Count while
                     ' g_Cradles is indexed from 0.
-                    If InStr(strCradleSerialNos, g_Cradles(intAttach - 1).SlaveNo) = 0 Then
+                    If InStr("," & strCradleSerialNos, "," & Trim(g_Cradles(intAttach - 1).SlaveNo).PadLeft(2, " "c) & ",") = 0 Then
 
                         ' The image index again depends on the cradle model and on whether the
                         ' cradle is in PC status.
@@ -779,11 +781,15 @@ Partial Public Class frmMain
             ' This pairs with BeginUpdate above. Before it, column 0 is hidden and the other
             ' columns are set to width -2, which in Windows Forms autosizes a column.
             Me.lvwDevice.EndUpdate()
+            bUpdating = False
             Me.lvwDevice.Refresh()
             Cursor.Current = Windows.Forms.Cursors.Default
         Catch ex As Exception
             ' Any failure, including a database or cast error, is logged with its stack trace. The
             ' user sees only the Message000 text, and the list may be left partly filled.
+            If bUpdating Then
+                Me.lvwDevice.EndUpdate()
+            End If
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
             Dim msgError As String
             msgError = g_ClsAppMessage.GetMessage("Message000")
