@@ -484,7 +484,7 @@ Partial Public Class frmMain
                     message = g_ClsAppMessage.GetMessage("Message576")
                     MessageBox.Show(message, Application.ProductName, _
                                MessageBoxButtons.OK, MessageBoxIcon.Stop)
-                    Exit Function
+                    Return -1
                 End If
             End If
 
@@ -505,6 +505,8 @@ Partial Public Class frmMain
                 End Select
             End If
         Catch ex As Exception
+            g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+            res = -1
         Finally
             If Not InComCheck Then
                 stdMode = g_MainForm.COMCheckControl(True)
