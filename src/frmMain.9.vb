@@ -357,6 +357,9 @@ Partial Public Class frmMain
                     Exit Sub
                 End If
             Finally
+                If frmMap IsNot Nothing Then
+                    frmMap.Dispose()
+                End If
                 '開啟 COM Port 要不停止自動檢查
                 answer = g_MainForm.COMCheckControl(True)
                 If answer = False Then
