@@ -55,7 +55,7 @@ Public Class frmNetSearch
         End Try
 
         ' all addresses Ping end.
-        Do Until restCnt <= 0
+        Do Until Thread.VolatileRead(restCnt) <= 0
             System.Threading.Thread.Sleep(100)
         Loop
     End Sub
@@ -83,7 +83,7 @@ Public Class frmNetSearch
                 If CountOnly = False Then
                     ThreadPool.QueueUserWorkItem(cb, IP)
                 End If
-                restCnt += 1
+                Interlocked.Increment(restCnt)
             Next
 
             For Each adr As IPAddress In AdrList
@@ -115,7 +115,7 @@ Public Class frmNetSearch
                         If CountOnly = False Then
                             ThreadPool.QueueUserWorkItem(cb, IP)
                         End If
-                        restCnt += 1
+                        Interlocked.Increment(restCnt)
                     End If
                 Next
 
@@ -139,7 +139,7 @@ Public Class frmNetSearch
                                 If CountOnly = False Then
                                     ThreadPool.QueueUserWorkItem(cb, IP)
                                 End If
-                                restCnt += 1
+                                Interlocked.Increment(restCnt)
                             End If
 
                         End If
@@ -160,11 +160,15 @@ Public Class frmNetSearch
 
                 Dim SDMstat As PingBravaniaStatus = mdlSMUSBVIEW.PingBRAVANIA(IP, Nothing)
                 If SDMstat = PingBravaniaStatus.IsBravania Then
-                    found = foundIPs.Add(IP)
-                    foundINs.Add(g_tmpSno)
+                    SyncLock foundIPs
+                        found = foundIPs.Add(IP)
+                        foundINs.Add(g_tmpSno)
+                    End SyncLock
 
                 End If
-                logs.Add(IP & " " & g_tmpSno & " " & PingBravaniaMsg(SDMstat))
+                SyncLock logs
+                    logs.Add(IP & " " & g_tmpSno & " " & PingBravaniaMsg(SDMstat))
+                End SyncLock
 
             End If
             ' Reports even after abort or on a failed ping, so restCnt still reaches zero. The
@@ -189,16 +193,18 @@ Public Class frmNetSearch
         Dim Found As Integer = e.ProgressPercentage
         ' Each queued PingIP reports exactly once, so this counts down to zero and releases the
         ' wait loop in DoWork. It runs on the UI thread.
-        restCnt -= 1
+        Interlocked.Decrement(restCnt)
 
         ' After abort, late replies are neither shown on the bar nor logged.
         If running = True Then
             ProgressBar1.Value += 1
 
-            While logs.Count > logCnt
-                g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, CStr(logs(logCnt)))
-                logCnt += 1
-            End While
+            SyncLock logs
+                While logs.Count > logCnt
+                    g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, CStr(logs(logCnt)))
+                    logCnt += 1
+                End While
+            End SyncLock
 
         End If
 
