@@ -1314,6 +1314,8 @@ Public Class frmSnap
 
         Try
 
+            lvwLogList.BeginUpdate()
+
             '***************************************************
             'データベースコネクション生成
             '***************************************************
@@ -1355,8 +1357,6 @@ Public Class frmSnap
             & dataReader1.GetValue(6) & ")"
 
             dataReader1.Close()
-
-            lvwLogList.BeginUpdate()
 
             lvwLogList.Columns.Clear()
             lvwLogList.Items.Clear()
@@ -1436,6 +1436,7 @@ Public Class frmSnap
                     ' Fields 10, 12 and 15 are GAS4VAL, GAS4FULL and GAS4UNIT.
                     str_ = g_ClsOther.CheckGasFullScale_(dataReader1.GetValue(10), dataReader1.GetValue(12))
                     If IsNumeric(str_) Then
+                        str_ = g_ClsOther.GasValueAtFormat(dataReader1.GetValue(10), dataReader1.GetValue(14))
                         str_ = str_ & dataReader1.GetValue(15)
                     End If
                     item_.SubItems.Add(str_)
@@ -1460,6 +1461,7 @@ Public Class frmSnap
         Catch ex As Exception
             ' Errors here are logged only, and no message box is shown.
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+            lvwLogList.EndUpdate()
 
         Finally
             ' Runs on both success and failure, so the database connection is released.
@@ -1720,7 +1722,7 @@ Public Class frmSnap
     ' 測定したガスのみを選別して表示する
     Private Sub BenzeneSnap()
 
-        ' Fills the list with benzene records: five fixed columns, a column for each named gas,
+        ' Fills the list with benzene records: five fixed columns, a column for gas cnt2,
         ' and in each row the cells of gas cnt2.
         Dim str_ As String, label_ As String
         Dim item_ As ListViewItem
@@ -1797,13 +1799,15 @@ Public Class frmSnap
                 ' ---. The rows below show data for that gas only. If no gas is named, cnt2 stays
                 ' 0.
                 If str_ <> "---(---)" Then
-                    lvwLogList.Columns.Add(str_, 100, HorizontalAlignment.Left)
+                    label_ = str_
                     cnt2 = index
                 End If
                 index = index + 1
             End While
 
             dataReader1.Close()
+
+            If cnt2 > 0 Then lvwLogList.Columns.Add(label_, 100, HorizontalAlignment.Left)
 
             ' ログ時間取得
             '20081125 パワーオンイベントは基本的には２件分取得する
@@ -1932,6 +1936,8 @@ Public Class frmSnap
                         item_.SubItems.Add(str_)
                     End If
                 Next
+                ' With no named gas, a blank cell stays under the String071 column.
+                If cnt2 = 0 Then item_.SubItems.Add("")
 
                 index = index + 1
             End While
