@@ -24,6 +24,9 @@ Handles MyBase.Load
         lvwBump.ListViewItemSorter = m_Comp
 
         m_Comp = New Comparer
+        lvwAlarm.ListViewItemSorter = m_Comp
+
+        m_Comp = New Comparer
         lvwCal.ListViewItemSorter = m_Comp
 
         ' The label blink period is two ticks, one colour swap per 800 ms tick, so 1.6 s for a
