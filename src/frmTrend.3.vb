@@ -412,8 +412,9 @@ Partial Public Class frmTrend
                 Me.Close()
             End If
         Catch ex As Exception
-            ' Errors are logged only, and Load carries on with whatever was filled.
+            ' Errors are logged; on the first load the folder is cleared so Load closes the form.
             Call mdlCalibrationStation.g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+            If asNew Then Me.m_folder = ""
 
         Finally
             ' Disconnect sits in Finally so the connection is released on every path, including
