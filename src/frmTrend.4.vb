@@ -18,8 +18,10 @@ Partial Public Class frmTrend
                 Call DrawGraph(False)
             Catch ex As Exception
                 ' If DrawGraph throws, the graph area is dropped: the list takes the full width,
-                ' all graph controls are disabled, and nothing is logged or shown. Only errors
+                ' all graph controls are disabled, and the error is logged. Only errors
                 ' outside DrawGraph reach the outer handler.
+                g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & _
+                                                                       ex.StackTrace)
                 pnlList.Width = pnlListAndGraph.Width
                 pnlGraph.Visible = False
                 rdoGraph.Enabled = False
@@ -405,20 +407,26 @@ Partial Public Class frmTrend
                         p.Y = e.Y
                     End If
                     g = sender.CreateGraphics()
-                    hdc = g.GetHdc()
-                    ' Mode 7 is the GDI XOR pen, where drawing the same rectangle twice restores
-                    ' the pixels. So the rectangle at m_P2 is drawn again to erase it, and then
-                    ' the rectangle at the new corner is drawn.
-                    SetROP2(hdc, 7)
-                    SelectObject(hdc, GetStockObject(3))
-                    Rectangle(hdc, m_P1.X, m_P1.Y, m_P2.X, m_P2.Y)
-                    Rectangle(hdc, m_P1.X, m_P1.Y, p.X, p.Y)
-                    SelectObject(hdc, GetStockObject(4))
-                    g.ReleaseHdc(hdc)
-                    ' m_P2 must always hold the corner that is on screen. Otherwise the next move
-                    ' erases the wrong rectangle and leaves a trail.
-                    m_P2.X = p.X
-                    m_P2.Y = p.Y
+                    Try
+                        hdc = g.GetHdc()
+                        ' Mode 7 is the GDI XOR pen, where drawing the same rectangle twice restores
+                        ' the pixels. So the rectangle at m_P2 is drawn again to erase it, and then
+                        ' the rectangle at the new corner is drawn.
+                        SetROP2(hdc, 7)
+                        SelectObject(hdc, GetStockObject(3))
+                        Rectangle(hdc, m_P1.X, m_P1.Y, m_P2.X, m_P2.Y)
+                        Rectangle(hdc, m_P1.X, m_P1.Y, p.X, p.Y)
+                        SelectObject(hdc, GetStockObject(4))
+                        g.ReleaseHdc(hdc)
+                        hdc = IntPtr.Zero
+                        ' m_P2 must always hold the corner that is on screen. Otherwise the next move
+                        ' erases the wrong rectangle and leaves a trail.
+                        m_P2.X = p.X
+                        m_P2.Y = p.Y
+                    Finally
+                        If hdc <> IntPtr.Zero Then g.ReleaseHdc(hdc)
+                        g.Dispose()
+                    End Try
 
                 End If
             End If
