@@ -108,6 +108,7 @@ Partial Public Class frmTrend
 
                         '生成処理
                         g = sender.CreateGraphics
+                        g.Dispose()
 
                         Dim param As Integer, p As GRAPH.PointData
 
@@ -633,6 +634,8 @@ Partial Public Class frmTrend
                 DrawGraph(False)
 
                 m_Image.Save(obj.FileName, System.Drawing.Imaging.ImageFormat.Bmp)
+                g.Dispose()
+                m_Image.Dispose()
             End If
 
         Catch ex As Exception
@@ -683,6 +686,7 @@ Partial Public Class frmTrend
                 DrawGraph(False)
 
                 Clipboard.SetDataObject(m_Image, True)
+                g.Dispose()
 
             End If
         Catch ex As Exception
