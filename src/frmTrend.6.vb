@@ -139,7 +139,7 @@ Partial Public Class frmTrend
             Dim fHeightLine As Integer = CInt(fontBody.GetHeight(e.Graphics) + 2)
             ' Lines per page is the margin height divided by the line height. Example: 900 / 15
             ' gives 60 lines.
-            Dim fLengthPage As Integer = CInt(e.MarginBounds.Height / fHeightLine)
+            Dim fLengthPage As Integer = e.MarginBounds.Height \ fHeightLine
 
             Dim iCountLine As Integer
             Dim lineData As String '読み込んだライン格納用
@@ -305,6 +305,14 @@ Partial Public Class frmTrend
             Else
                 e.HasMorePages = False
             End If
+            fontGraph.Dispose()
+            fontHead.Dispose()
+            fontBody.Dispose()
+            brush.Dispose()
+            penLine.Dispose()
+            penFrame.Dispose()
+            formatMiddleRight.Dispose()
+            formatFarRight.Dispose()
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, _
             ex.Message & vbNewLine & ex.StackTrace)
@@ -382,6 +390,12 @@ Partial Public Class frmTrend
 
             ' restore MarginTop
             m_Graph.MarginTop = MarginTop
+            fontGraph.Dispose()
+            fontHead.Dispose()
+            fontBody.Dispose()
+            brush.Dispose()
+            formatMiddleRight.Dispose()
+            formatFarRight.Dispose()
 
 
         Catch ex As Exception
