@@ -143,6 +143,14 @@ Partial Public Class frmTrend
         recty = CInt(recty + (fontHeader.GetHeight(e.Graphics) * 2))
         e.Graphics.DrawLine(penPrint2, e.MarginBounds.Left, recty, e.MarginBounds.Right, recty)
         cnt_r += 2
+
+        fontHeader.Dispose()
+        fontData.Dispose()
+        brushPrint.Dispose()
+        penPrint.Dispose()
+        penPrint2.Dispose()
+        sf.Dispose()
+        sf2.Dispose()
     End Sub
 
 #Region "Control Events"
