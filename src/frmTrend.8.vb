@@ -186,7 +186,7 @@ Partial Public Class frmTrend
         FileOpen(fno, fpath, OpenMode.Binary, OpenAccess.Read)
         ' Each record is 34 bytes: a Date (8), six Single readings (6 x 4 = 24) and a Short flag
         ' word (2), read in that order below. Any partial record at the end is not counted.
-        icounter = LOF(fno) / 34
+        icounter = LOF(fno) \ 34
         i = 0
 
         If icounter Then
@@ -313,7 +313,7 @@ Partial Public Class frmTrend
              For i = 0 To constGax - 1
 
                  m_Graph.PointDatas(i).DataY(mmm) = (temp3(m_Graph.PointDatas(i).SensorNo - 1) * m_Graph.DataMagnification)
-                 If temp3(i) = -101 Then
+                 If temp3(m_Graph.PointDatas(i).SensorNo - 1) = -101 Then
                      faultcounter += 1
                  End If
                 m_Graph.PointDatas(i).DataY_org(mmm) = temp5(m_Graph.PointDatas(i).SensorNo - 1)
