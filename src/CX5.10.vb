@@ -367,7 +367,7 @@ mSkip:
                 GasLists(cntwk).Min = ((vData(st + 11) * 256 + vData(st + 12)) / (10 ^ GasLists(cntwk).Points))
             End If
 
-            If Not (vData(st + 13) = &HDD And vData(st + 13) = &HDD) Then
+            If Not (vData(st + 13) = &HDD And vData(st + 14) = &HDD) Then
                 GasLists(cntwk).MinDate = (logDate(vData, st + 13))
             Else
                 GasLists(cntwk).MinDate = #1/1/1900#
