@@ -281,10 +281,11 @@ wrongHeader:
         Dim timeS As Long, newDate As Date
         Dim GasAlarm As Short
         Dim successful As Boolean = False
+        Dim recLen As Integer = 4
 
         '通道、事件、命令點、讀數點 == MSec
         MSec = (vData(st + 2) And 1) + (vData(st + 2) And 2) + (vData(st + 2) And 4) + (vData(st + 2) And 8)
-        ' Any error returns False, but st still advances 4.
+        ' Any error returns False, but st still advances past the record.
         On Error GoTo LL
         ' 0x80 and above is a reading, 0x70 to 0x7F a command, and 0x50 to 0x6F an event. Lower
         ' types store nothing but still return True.
@@ -313,6 +314,7 @@ wrongHeader:
         ElseIf vData(st + 2) >= &H70 Then
             '命令點
             ms_CMD = g_ClsOther.CheckToEventValue(vData(st + 3))
+            If ms_CMD = (-182) Then recLen = 20
             ' Channel 15 applies the command to every channel from 0 to m_SensorCmdCount - 1.
             If MSec = 15 Then
                 Chn = 0 : j = m_SensorCmdCount - 1
@@ -337,15 +339,12 @@ wrongHeader:
                         pubStr = ""
                     End If
                     AddEvents(i, newDate, ms_CMD, GasBase.Dates, pubStr)
-                    ' An event array overflow returns False. It still advances only 4 bytes.
+                    ' An event array overflow returns False.
                     If mEventCount > UBound(GasEvents) Then
                         GoTo LL
                     End If
                 End If
             Next
-            If ms_CMD = (-182) Then
-                st = st + 16
-            End If
         ElseIf vData(st + 2) >= &H50 Then
             '事件點
             ms = vData(st + 3)
@@ -370,7 +369,8 @@ wrongHeader:
         End If
         successful = True
 LL:
-        st = st + 4
+        ' A record is 4 bytes, 20 with the text of command -182, on success and on error alike.
+        st = st + recLen
         SetData = successful
         Exit Function
     End Function
