@@ -190,7 +190,7 @@ Partial Public Class GX6000
         ' Resetting the count makes the next fill start from row 0.
         mDataCount = 0
 
-        For i = 0 To UBound(GasDatas) - 1
+        For i = 0 To UBound(GasDatas)
             GasDatas(i).SeqNo = 0
             GasDatas(i).Events = -101
             GasDatas(i).GasNo = -101
@@ -204,7 +204,7 @@ Partial Public Class GX6000
 
         mSettingCnt = 0
 
-        For i = 0 To UBound(SettingDatas) - 1
+        For i = 0 To UBound(SettingDatas)
             SettingDatas(i).SeqNo = 0
             SettingDatas(i).ChangeDate = #1/1/1900#
             SettingDatas(i).Pno = CStr(0)
