@@ -250,8 +250,8 @@ Partial Public Class GX6000
         Dim iRetry As Integer
         Dim iRSP As Integer
 
-        ' This method has no Try, so conversion or Substring exceptions reach the caller instead
-        ' of becoming -9.
+        ' As in the other methods, conversion or Substring exceptions become -9.
+        Try
         m_CommTimeOut = g_Setting.TimeOutA
 
         sCmdCode = "AT"
@@ -291,6 +291,10 @@ Partial Public Class GX6000
         m_OxyAlarmType.Read = CInt(sRecvBuffer.Substring(10, 1))
 
         Return 0
+
+        Catch ex As Exception
+            Return -9
+        End Try
 
     End Function
 
