@@ -259,7 +259,8 @@ Partial Public Class GX6000
             End If
             Return m_Complete.Complete
         Catch ex As Exception
-            Return True
+            m_Complete.Complete = False
+            Return False
         End Try
     End Function
 
