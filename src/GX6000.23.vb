@@ -487,7 +487,7 @@ Partial Public Class GX6000
             Do
                 System.Threading.Thread.Sleep(10)
                 System.Windows.Forms.Application.DoEvents()
-                If vData(pst) = &HEE And vData(pst + 1) = &HEE Then
+                If pst <= UBound(vData) - 4 AndAlso vData(pst) = &HEE AndAlso vData(pst + 1) = &HEE Then
                     Select Case vData(pst + 4)
                         Case 0, &H40
                             ' A new header closes the previous interval first.
