@@ -11,6 +11,7 @@ Partial Public Class CradleGX6000
             output = CStr(parts(0)).PadLeft(3, "0") & "," & CStr(parts(1)).PadLeft(3, "0") & "," & CStr(parts(2)).PadLeft(3, "0") & "," & CStr(parts(3)).PadLeft(3, "0")
         Catch ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+            Throw
         End Try
 
         Return output
