@@ -344,7 +344,9 @@ Partial Public Class CX5
                     'ゴミデータ削除を行う
                     '------------------------------------------------
                     delKari(logOleDB, ID)
-                    InsertDeviceLog(0, ID, logOleDB, w_DT)
+                    If InsertDeviceLog(0, ID, logOleDB, w_DT) <> 0 Then
+                        Throw New Exception("InsertDeviceLog returned an error.")
+                    End If
 
                     ' Read errors mark the cradle NG, but the device log is still committed.
                     If FirstCheck Then
