@@ -42,8 +42,10 @@ Partial Public Class frmMain
         Dim Cradle As BaseCradle
         Dim Status As String
 
+        Dim bUpdating As Boolean = False
         Try
             Me.lvwDevice.BeginUpdate()
+            bUpdating = True
             For Each LVI As ListViewItem In Me.lvwDevice.Items
 
                 ' company code + model code -- seperator "-" -- serial no
@@ -99,9 +101,13 @@ Partial Public Class frmMain
             ' status texts of any length stay visible.
             Me.lvwDevice.Columns(Me.chdStatus.Index).Width = -2
             Me.lvwDevice.EndUpdate()
+            bUpdating = False
             Me.lvwDevice.Refresh()
 
         Catch ex As Exception
+            If bUpdating Then
+                Me.lvwDevice.EndUpdate()
+            End If
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message + ControlChars.NewLine + ex.StackTrace)
             MessageStr = g_ClsAppMessage.GetMessage("Message000")
             MessageBox.Show(MessageStr, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
