@@ -140,6 +140,9 @@ Partial Public Class frmMain
                         Exit Sub
                     End If
                 Finally
+                    If frmMap IsNot Nothing Then
+                        frmMap.Dispose()
+                    End If
                     ' This call is in Finally, so it runs on every exit, including Cancel's Exit
                     ' Sub and any exception.
                     res = CType(g_MainForm.COMCheckControl(True), MsgBoxResult)
