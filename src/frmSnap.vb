@@ -1709,6 +1709,7 @@ Public Class frmSnap
 
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+            lvwLogList.EndUpdate()
 
         Finally
             If Not conn_ Is Nothing Then
@@ -1955,6 +1956,7 @@ Public Class frmSnap
 
         Catch ex As Exception
             g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+            lvwLogList.EndUpdate()
 
         Finally
             If Not conn_ Is Nothing Then
