@@ -372,9 +372,9 @@ Partial Public Class frmLog
             strLF = "" & vbTab & ""
 
             ' Rows are spaced by font height plus 2. Example: a 980-high margin area with a
-            ' 16-high row gives CInt(61.25) = 61 rows per page.
+            ' 16-high row gives 61 rows per page.
             inp1Column = CInt(fntData.GetHeight(e.Graphics) + 2.0F)
-            intLinesOfPage = CInt(e.MarginBounds.Height / inp1Column)
+            intLinesOfPage = e.MarginBounds.Height \ inp1Column
             i = 0
             ' Gap between columns is half the font height, for example 12 gives 6, and it is
             ' halved again when there are more than 7 columns.

@@ -402,9 +402,7 @@ Partial Public Class frmLog
             sep = vbTab
             ' Row height is the font height plus 2, and is used for both data rows and headings.
             lineHeight = fntLogStrCalTest.GetHeight(e.Graphics) + 2
-            ' "/" yields a Double, and assigning it to an Integer rounds to the nearest even value
-            ' rather than down.
-            iLineCount = e.MarginBounds.Height / lineHeight
+            iLineCount = e.MarginBounds.Height \ lineHeight
             ' Rounds rows per page down to 6 plus a multiple of 3, matching the 3-row page header
             ' and the 3-row section headings. For example, 40 rows give Fix(34 / 3) = 11, so 11 *
             ' 3 + 6 = 39.

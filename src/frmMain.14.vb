@@ -453,9 +453,9 @@ Partial Public Class frmMain
             ' / 9 * 10 + 2 = 18.67, which rounds to 19.
             Dim nLineHeigth As Integer = CInt(ftPrnt8.GetHeight(e.Graphics) / 9 * 10 + 2)
 
-            ' This is how many lines fit between the margins, rounded by CInt. A 730-unit margin
-            ' height with 19-unit lines gives 38.
-            Dim totalLine As Integer = CInt(e.MarginBounds.Height / nLineHeigth)
+            ' This is how many lines fit between the margins. A 730-unit margin height with
+            ' 19-unit lines gives 38.
+            Dim totalLine As Integer = e.MarginBounds.Height \ nLineHeigth
             Dim nStartLine As Integer = 0
             Dim nCurLine As Integer
             Dim sNow As String

@@ -351,8 +351,7 @@ Public Class frmSnap
             Dim s2 As String
             Dim cntras As Integer   ' 行カウンタ
 
-            ' Set below as MarginBounds.Height / stdHight. The Double quotient is rounded, not
-            ' truncated, when it is stored, so 730 / 16 = 45.6 gives 46 rows.
+            ' Set below as MarginBounds.Height \ stdHight, so 730 / 16 = 45.6 gives 45 rows.
             Dim linesPerPage As Integer        '  一頁当たりの行数
             ' Row pitch is the 9-point print font height plus 2, rounded to a whole unit. Row n is
             ' drawn at MarginBounds.Top + n * stdHight.
@@ -388,7 +387,7 @@ Public Class frmSnap
             '**********************************************
             ' 一頁に印刷できる行数の解析
             '**********************************************
-            linesPerPage = e.MarginBounds.Height / stdHight
+            linesPerPage = e.MarginBounds.Height \ stdHight
 
             '**********************************************
             ' 行カウンタ
@@ -692,7 +691,7 @@ Public Class frmSnap
             '**********************************************
             ' 一頁に印刷できる行数の解析
             '**********************************************
-            linesPerPage = e.MarginBounds.Height / stdHight
+            linesPerPage = e.MarginBounds.Height \ stdHight
 
             '**********************************************
             ' 行カウンタ
@@ -957,7 +956,7 @@ Public Class frmSnap
             '**********************************************
             ' 一頁に印刷できる行数の解析
             '**********************************************
-            linesPerPage = e.MarginBounds.Height / stdHight
+            linesPerPage = e.MarginBounds.Height \ stdHight
 
             '**********************************************
             ' 行カウンタ
