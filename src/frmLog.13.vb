@@ -96,7 +96,7 @@ Partial Public Class frmLog
                     PrintMessage1 = ""
                     If Not tvwHistory.SelectedNode.Parent Is Nothing Then
                         If tvwHistory.SelectedNode.Parent.ImageIndex = 2 Then
-                            PrintMessage1 = tvwHistory.Parent.Text
+                            PrintMessage1 = tvwHistory.SelectedNode.Parent.Text
                         End If
                     End If
 
