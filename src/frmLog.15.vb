@@ -439,6 +439,7 @@ Partial Public Class frmLog
                             sqlA = "DELETE" ' Deleting interval event
                             sqlA = sqlA & " FROM INTERVAL_EVENT"
                             sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
+                            sqlA = sqlA & " AND BASEDATE >= #" & Format(New Date(l_SerialNo.Substring(0, 4), l_SerialNo.Substring(5, 2), 1), "s").Substring(0, 10) & "# AND BASEDATE < #" & Format(New Date(l_SerialNo.Substring(0, 4), l_SerialNo.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
                             l_RowCount = myConnection.ExecuteSql(sqlA)
 
                         Case 14 'Events History

@@ -108,7 +108,7 @@ Partial Public Class frmLog
               iDeleteLevel = 6
             Else
               Select Case selNode.ImageIndex
-                Case 3, 4, 5, 6, 7, 12, 14, 16, 18, 23, 28
+                Case 3, 4, 5, 6, 7, 12, 14, 16, 18, 20, 23, 28
                   Dim tnTmp As TreeNode = selNode.Parent
                   If tnTmp Is Nothing Then
                     iDeleteLevel = 5
