@@ -287,26 +287,30 @@ Partial Public Class frmLog
                             End If
 
                         Case 3 'Interval Events Data
-                            '———————————————————————————————Log Head————————————————————————————————
-                            sqlA = "DELETE" ' Deleting LOG_HEAD
-                            sqlA = sqlA & " FROM LOG_HEAD"
-                            sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =1"
-                            Call getTrendFolder(myConnection, sqlA, c_strPathS)
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                            If l_seqno <> "" Then
+                                '———————————————————————————————Log Head————————————————————————————————
+                                sqlA = "DELETE" ' Deleting LOG_HEAD
+                                sqlA = sqlA & " FROM LOG_HEAD"
+                                sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =1"
+                                Call getTrendFolder(myConnection, sqlA, c_strPathS)
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
 
-                            '———————————————————————————————INTERVAL EVENT DATA————————————————————————————————
-                            sqlA = "DELETE" ' Deleting interval event
-                            sqlA = sqlA & " FROM INTERVAL_EVENT"
-                            sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                                '———————————————————————————————INTERVAL EVENT DATA————————————————————————————————
+                                sqlA = "DELETE" ' Deleting interval event
+                                sqlA = sqlA & " FROM INTERVAL_EVENT"
+                                sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
+                            End If
 
                         Case 14 'Events History
-                            '———————————————————————————————Log Head————————————————————————————————
-                            sqlA = "DELETE" ' Deleting LOG_HEAD
-                            sqlA = sqlA & " FROM LOG_HEAD"
-                            sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =9"
-                            Call getTrendFolder(myConnection, sqlA, c_strPathS)
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                            If l_seqno <> "" Then
+                                '———————————————————————————————Log Head————————————————————————————————
+                                sqlA = "DELETE" ' Deleting LOG_HEAD
+                                sqlA = sqlA & " FROM LOG_HEAD"
+                                sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =9"
+                                Call getTrendFolder(myConnection, sqlA, c_strPathS)
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
+                            End If
 
                             '———————————————————————————————CHANGE HISTORY————————————————————————————————
                         Case 5 'Calibration
@@ -341,57 +345,67 @@ Partial Public Class frmLog
 
                             '———————————————————————————————SNAPSHOT DATA————————————————————————————————
                         Case 16 'LVM History
-                            sqlA = "DELETE" 'Deleting Log Heads
-                            sqlA = sqlA & " FROM LOG_HEAD"
-                            ' Unlike the interval branches, this LOG_HEAD delete has no
-                            ' getTrendFolder call, so no trend files are collected for it.
-                            sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =" & LVM_HISTORY_ID_COL
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                            If l_seqno <> "" Then
+                                sqlA = "DELETE" 'Deleting Log Heads
+                                sqlA = sqlA & " FROM LOG_HEAD"
+                                ' Unlike the interval branches, this LOG_HEAD delete has no
+                                ' getTrendFolder call, so no trend files are collected for it.
+                                sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =" & LVM_HISTORY_ID_COL
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
 
-                            sqlA = "DELETE" ' Deleting SNAPSHOT DATA
-                            sqlA = sqlA & " FROM SNAPSHOT"
-                            sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                                sqlA = "DELETE" ' Deleting SNAPSHOT DATA
+                                sqlA = sqlA & " FROM SNAPSHOT"
+                                sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
+                                sqlA = sqlA & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE TYPES =16)"
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
+                            End If
 
                         Case 28 'OPCVM History
-                            sqlA = "DELETE" 'Deleting Log Heads
-                            sqlA = sqlA & " FROM LOG_HEAD"
-                            sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =16"
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                            If l_seqno <> "" Then
+                                sqlA = "DELETE" 'Deleting Log Heads
+                                sqlA = sqlA & " FROM LOG_HEAD"
+                                sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =16"
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
 
-                            sqlA = "DELETE" ' Deleting SNAPSHOT DATA
-                            sqlA = sqlA & " FROM SNAPSHOT"
-                            sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                                sqlA = "DELETE" ' Deleting SNAPSHOT DATA
+                                sqlA = sqlA & " FROM SNAPSHOT"
+                                sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
+                                sqlA = sqlA & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE TYPES =" & LVM_HISTORY_ID_COL & ")"
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
+                            End If
 
                             '———————————————————————————————LEAK TEST————————————————————————————————
                         Case 18 'Leak Test
-                            sqlA = "DELETE" 'Deleting Log Heads
-                            sqlA = sqlA & " FROM LOG_HEAD"
-                            sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =13"
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                            If l_seqno <> "" Then
+                                sqlA = "DELETE" 'Deleting Log Heads
+                                sqlA = sqlA & " FROM LOG_HEAD"
+                                sqlA = sqlA & " WHERE SEQNO IN (" & l_seqno & ") AND TYPES =13"
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
 
-                            sqlA = "DELETE" ' Deleting LEAK
-                            sqlA = sqlA & " FROM LEAK"
-                            sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                                sqlA = "DELETE" ' Deleting LEAK
+                                sqlA = sqlA & " FROM LEAK"
+                                sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
+                            End If
 
                             '———————————————————————————————EVENT HISTORY UNIT — —————————————————————————————
                         Case 7 'Events History
-                            sqlA = "DELETE" ' ALARM_EVENT 
-                            sqlA = sqlA & " FROM ALARM_EVENT"
-                            sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                            If l_seqno <> "" Then
+                                sqlA = "DELETE" ' ALARM_EVENT 
+                                sqlA = sqlA & " FROM ALARM_EVENT"
+                                sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
 
-                            sqlA = "DELETE" ' TROUBLE_EVENT 
-                            sqlA = sqlA & " FROM TROUBLE_EVENT"
-                            sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                                sqlA = "DELETE" ' TROUBLE_EVENT 
+                                sqlA = sqlA & " FROM TROUBLE_EVENT"
+                                sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
 
-                            sqlA = "DELETE" ' POWER_EVENT
-                            sqlA = sqlA & " FROM POWER_EVENT"
-                            sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
-                            l_RowCount = myConnection.ExecuteSql(sqlA)
+                                sqlA = "DELETE" ' POWER_EVENT
+                                sqlA = sqlA & " FROM POWER_EVENT"
+                                sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
+                                l_RowCount = myConnection.ExecuteSql(sqlA)
+                            End If
 
                         Case 23 'Alarm Check
                             If l_seqno <> "" Then
@@ -509,6 +523,7 @@ Partial Public Class frmLog
                             sqlA = sqlA & " FROM SNAPSHOT"
                             sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
                             sqlA = sqlA & " AND DATES >= #" & Format(New Date(l_SerialNo.Substring(0, 4), l_SerialNo.Substring(5, 2), 1), "s").Substring(0, 10) & "# AND DATES < #" & Format(New Date(l_SerialNo.Substring(0, 4), l_SerialNo.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
+                            sqlA = sqlA & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE TYPES =16)"
                             l_RowCount = myConnection.ExecuteSql(sqlA)
 
                         Case 28 'OPCVM History
@@ -522,6 +537,7 @@ Partial Public Class frmLog
                             sqlA = sqlA & " FROM SNAPSHOT"
                             sqlA = sqlA & " WHERE RELNO IN (" & l_seqno & ")"
                             sqlA = sqlA & " AND DATES >= #" & Format(New Date(l_SerialNo.Substring(0, 4), l_SerialNo.Substring(5, 2), 1), "s").Substring(0, 10) & "# AND DATES < #" & Format(New Date(l_SerialNo.Substring(0, 4), l_SerialNo.Substring(5, 2), 1).AddMonths(1), "s").Substring(0, 10) & "#"
+                            sqlA = sqlA & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE TYPES =" & LVM_HISTORY_ID_COL & ")"
                             l_RowCount = myConnection.ExecuteSql(sqlA)
 
                             '———————————————————————————————LEAK TEST————————————————————————————————

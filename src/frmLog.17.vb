@@ -328,22 +328,26 @@ Partial Public Class frmLog
         ElseIf iDeleteLevel = 2 Then
           Select Case iType
             Case 4 'Alarm Event
-              sSql = "DELETE"
-              sSql = sSql & " FROM LOG_HEAD"
-              sSql = sSql & " WHERE SEQNO IN (" & sSeqFrom & ") AND [NAMES] LIKE 'AL%'"
-              getTrendFolder(oOleDbCon, sSql, tDelFolder)
-              oOleDbCon.ExecuteSql(sSql)
+              If sSeqFrom <> "" Then
+                sSql = "DELETE"
+                sSql = sSql & " FROM LOG_HEAD"
+                sSql = sSql & " WHERE SEQNO IN (" & sSeqFrom & ") AND [NAMES] LIKE 'AL%'"
+                getTrendFolder(oOleDbCon, sSql, tDelFolder)
+                oOleDbCon.ExecuteSql(sSql)
+              End If
 
             Case 3 'Interval Event
-              sSql = "DELETE"
-              sSql = sSql & " FROM LOG_HEAD"
-              sSql = sSql & " WHERE SEQNO IN (" & sSeqFrom & ") AND [NAMES] LIKE 'IV%'"
-              getTrendFolder(oOleDbCon, sSql, tDelFolder)
-              oOleDbCon.ExecuteSql(sSql)
-              sSql = "DELETE"
-              sSql = sSql & " FROM INTERVAL_EVENT"
-              sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
-              oOleDbCon.ExecuteSql(sSql)
+              If sSeqFrom <> "" Then
+                sSql = "DELETE"
+                sSql = sSql & " FROM LOG_HEAD"
+                sSql = sSql & " WHERE SEQNO IN (" & sSeqFrom & ") AND [NAMES] LIKE 'IV%'"
+                getTrendFolder(oOleDbCon, sSql, tDelFolder)
+                oOleDbCon.ExecuteSql(sSql)
+                sSql = "DELETE"
+                sSql = sSql & " FROM INTERVAL_EVENT"
+                sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
+                oOleDbCon.ExecuteSql(sSql)
+              End If
 
             Case 5 'Calibration
               If sSeqFrom <> "" Then
@@ -376,61 +380,71 @@ Partial Public Class frmLog
               oOleDbCon.ExecuteSql(sSql)
 
             Case 7 'Trouble Event
-              sSql = "DELETE"
-              sSql = sSql & " FROM ALARM_EVENT"
-              sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
-              oOleDbCon.ExecuteSql(sSql)
-              sSql = "DELETE"
-              sSql = sSql & " FROM TROUBLE_EVENT"
-              sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
-              oOleDbCon.ExecuteSql(sSql)
-              sSql = "DELETE"
-              sSql = sSql & " FROM POWER_EVENT"
-              sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
-              oOleDbCon.ExecuteSql(sSql)
+              If sSeqFrom <> "" Then
+                sSql = "DELETE"
+                sSql = sSql & " FROM ALARM_EVENT"
+                sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
+                oOleDbCon.ExecuteSql(sSql)
+                sSql = "DELETE"
+                sSql = sSql & " FROM TROUBLE_EVENT"
+                sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
+                oOleDbCon.ExecuteSql(sSql)
+                sSql = "DELETE"
+                sSql = sSql & " FROM POWER_EVENT"
+                sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
+                oOleDbCon.ExecuteSql(sSql)
+              End If
 
             Case 16 'SnapShot
-              sSql = "DELETE"
-              sSql = sSql & " FROM LOG_HEAD"
-              sSql = sSql & " WHERE SEQNO IN (" & sSeqFrom & ") AND [NAMES] LIKE 'SS%'"
-              getTrendFolder(oOleDbCon, sSql, tDelFolder)
-              oOleDbCon.ExecuteSql(sSql)
-              ' This table is keyed by the SEQNO list gathered before any delete, so unlike the
-              ' all-records branch it can safely follow the LOG_HEAD delete.
-              sSql = "DELETE"
-              sSql = sSql & " FROM SNAPSHOT"
-              sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
-              sSql = sSql & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE [NAMES] LIKE 'BNZ%')"
-              oOleDbCon.ExecuteSql(sSql)
+              If sSeqFrom <> "" Then
+                sSql = "DELETE"
+                sSql = sSql & " FROM LOG_HEAD"
+                sSql = sSql & " WHERE SEQNO IN (" & sSeqFrom & ") AND [NAMES] LIKE 'SS%'"
+                getTrendFolder(oOleDbCon, sSql, tDelFolder)
+                oOleDbCon.ExecuteSql(sSql)
+                ' This table is keyed by the SEQNO list gathered before any delete, so unlike the
+                ' all-records branch it can safely follow the LOG_HEAD delete.
+                sSql = "DELETE"
+                sSql = sSql & " FROM SNAPSHOT"
+                sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
+                sSql = sSql & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE [NAMES] LIKE 'BNZ%')"
+                oOleDbCon.ExecuteSql(sSql)
+              End If
 
             Case 28 'BenZene
-              sSql = "DELETE"
-              sSql = sSql & " FROM LOG_HEAD"
-              sSql = sSql & " WHERE SEQNO IN (" & sSeqFrom & ") AND [NAMES] LIKE 'BNZ%'"
-              getTrendFolder(oOleDbCon, sSql, tDelFolder)
-              oOleDbCon.ExecuteSql(sSql)
-              sSql = "DELETE"
-              sSql = sSql & " FROM SNAPSHOT"
-              sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
-              sSql = sSql & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE [NAMES] LIKE 'SS%')"
-              oOleDbCon.ExecuteSql(sSql)
+              If sSeqFrom <> "" Then
+                sSql = "DELETE"
+                sSql = sSql & " FROM LOG_HEAD"
+                sSql = sSql & " WHERE SEQNO IN (" & sSeqFrom & ") AND [NAMES] LIKE 'BNZ%'"
+                getTrendFolder(oOleDbCon, sSql, tDelFolder)
+                oOleDbCon.ExecuteSql(sSql)
+                sSql = "DELETE"
+                sSql = sSql & " FROM SNAPSHOT"
+                sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
+                sSql = sSql & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE [NAMES] LIKE 'SS%')"
+                oOleDbCon.ExecuteSql(sSql)
+              End If
 
             Case 18 'Leak Test
-              sSql = "DELETE"
-              sSql = sSql & " FROM LOG_HEAD"
-              sSql = sSql & " WHERE SEQNO IN (" & sSeqFrom & ") AND [NAMES] LIKE 'LK%'"
-              getTrendFolder(oOleDbCon, sSql, tDelFolder)
-              oOleDbCon.ExecuteSql(sSql)
-              sSql = "DELETE"
-              sSql = sSql & " FROM LEAK"
-              sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
-              oOleDbCon.ExecuteSql(sSql)
+              If sSeqFrom <> "" Then
+                sSql = "DELETE"
+                sSql = sSql & " FROM LOG_HEAD"
+                sSql = sSql & " WHERE SEQNO IN (" & sSeqFrom & ") AND [NAMES] LIKE 'LK%'"
+                getTrendFolder(oOleDbCon, sSql, tDelFolder)
+                oOleDbCon.ExecuteSql(sSql)
+                sSql = "DELETE"
+                sSql = sSql & " FROM LEAK"
+                sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
+                oOleDbCon.ExecuteSql(sSql)
+              End If
 
             Case 20 'User Setting
-              sSql = "DELETE"
-              sSql = sSql & " FROM SETTING_EVENT"
-              sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
-              oOleDbCon.ExecuteSql(sSql)
+              If sSeqFrom <> "" Then
+                sSql = "DELETE"
+                sSql = sSql & " FROM SETTING_EVENT"
+                sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ")"
+                oOleDbCon.ExecuteSql(sSql)
+              End If
 
             Case 23 'Alarm Check
               If sSeqFrom <> "" Then
@@ -566,6 +580,8 @@ Partial Public Class frmLog
               sSql = "DELETE"
               sSql = sSql & " FROM SNAPSHOT"
               sSql = sSql & " WHERE RELNO IN (" & sSeqFrom & ") "
+              sSql = sSql & " AND DATES >= #" & Format(New Date(CInt(sDelName.Substring(0, 4)), CInt(sDelName.Substring(5, 2)), 1), "s").Substring(0, 10) & "# AND DATES < #" & Format(New Date(CInt(sDelName.Substring(0, 4)), CInt(sDelName.Substring(5, 2)), 1).AddMonths(1), "s").Substring(0, 10) & "#"
+              sSql = sSql & " AND RELNO NOT IN (SELECT SEQNO FROM LOG_HEAD WHERE [NAMES] LIKE 'SS%')"
               oOleDbCon.ExecuteSql(sSql)
 
             Case 18 'Leak Test
@@ -1033,7 +1049,7 @@ Partial Public Class frmLog
             sSql = "DELETE"
             sSql = sSql & " FROM LOG_HEAD"
             sSql = sSql & " WHERE [NAMES] LIKE 'SS%'"
-            sSql = sSql & " AND DATES >= #" & Format(sTimeValue3, "G") & "# AND DATES <= #" & Format(sTimeValue2, "G") & "#"
+            sSql = sSql & " AND DATES >= #" & Format(sTimeValue3, "s").Replace("T", " ") & "# AND DATES <= #" & Format(sTimeValue2, "s").Replace("T", " ") & "#"
             getTrendFolder(oOleDbCon, sSql, tDelFolder)
             oOleDbCon.ExecuteSql(sSql)
 
@@ -1042,13 +1058,13 @@ Partial Public Class frmLog
             sSql = "DELETE"
             sSql = sSql & " FROM SNAPSHOT"
             sSql = sSql & " WHERE "
-            sSql = sSql & " DATES >= #" & Format(sTimeValue5, "G") & "# AND DATES <= #" & Format(sTimeValue4, "G") & "#"
+            sSql = sSql & " DATES >= #" & Format(sTimeValue5, "s").Replace("T", " ") & "# AND DATES <= #" & Format(sTimeValue4, "s").Replace("T", " ") & "#"
             sSql = sSql & " AND RELNO IN (SELECT SEQNO FROM LOG_HEAD WHERE [NAMES] LIKE 'BNZ%')"
             oOleDbCon.ExecuteSql(sSql)
             sSql = "DELETE"
             sSql = sSql & " FROM LOG_HEAD"
             sSql = sSql & " WHERE [NAMES] LIKE 'BNZ%'"
-            sSql = sSql & " AND DATES >= #" & Format(sTimeValue5, "G") & "# AND DATES <= #" & Format(sTimeValue4, "G") & "#"
+            sSql = sSql & " AND DATES >= #" & Format(sTimeValue5, "s").Replace("T", " ") & "# AND DATES <= #" & Format(sTimeValue4, "s").Replace("T", " ") & "#"
             getTrendFolder(oOleDbCon, sSql, tDelFolder)
             oOleDbCon.ExecuteSql(sSql)
 
@@ -1057,13 +1073,13 @@ Partial Public Class frmLog
             sSql = "DELETE"
             sSql = sSql & " FROM LOG_HEAD"
             sSql = sSql & " WHERE [NAMES] LIKE 'LK%'"
-            sSql = sSql & " AND DATES >= #" & Format(sTimeValue7, "G") & "# AND DATES <= #" & Format(sTimeValue6, "G") & "#"
+            sSql = sSql & " AND DATES >= #" & Format(sTimeValue7, "s").Replace("T", " ") & "# AND DATES <= #" & Format(sTimeValue6, "s").Replace("T", " ") & "#"
             getTrendFolder(oOleDbCon, sSql, tDelFolder)
             oOleDbCon.ExecuteSql(sSql)
             sSql = "DELETE"
             sSql = sSql & " FROM LEAK"
             sSql = sSql & " WHERE "
-            sSql = sSql & " DATES >= #" & Format(sTimeValue7, "G") & "# AND DATES <= #" & Format(sTimeValue6, "G") & "#"
+            sSql = sSql & " DATES >= #" & Format(sTimeValue7, "s").Replace("T", " ") & "# AND DATES <= #" & Format(sTimeValue6, "s").Replace("T", " ") & "#"
             oOleDbCon.ExecuteSql(sSql)
 
           Case 10
