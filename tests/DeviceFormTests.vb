@@ -174,6 +174,8 @@ Public Class DeviceFormTests
             Dim station As ComboBox = DeviceForm.Member(frm, "cmbStationID")
             station.SelectedIndex = station.Items.Cast(Of Object)().ToList().FindIndex(Function(i) Trim(i) = "STATION-02")
             CType(DeviceForm.Member(frm, "nudCalInterval"), NumericUpDown).Value = 120
+            ' Panic on with man-down off: the two are stored each in its own column.
+            CType(DeviceForm.Member(frm, "chkPanic"), CheckBox).Checked = True
             Assert.True(m_Form.ClickOK(frm), "the form did not close after writing")
             Assert.Equal(1, StationFixture.LogCount(writes))
 
@@ -184,6 +186,8 @@ Public Class DeviceFormTests
             Assert.Equal("STATION-02", Trim(CType(DeviceForm.Member(frm, "cmbStationID"), ComboBox).Text))
             Assert.Equal("USER-01", Trim(CType(DeviceForm.Member(frm, "cmbUserID"), ComboBox).Text))
             Assert.Equal(120D, CType(DeviceForm.Member(frm, "nudCalInterval"), NumericUpDown).Value)
+            Assert.True(CType(DeviceForm.Member(frm, "chkPanic"), CheckBox).Checked, "panic was stored as man-down")
+            Assert.False(CType(DeviceForm.Member(frm, "chkMandown"), CheckBox).Checked, "man-down was stored as panic")
             frm.Close()
             ' Each record keeps an ID of its own.
             Assert.Equal(0, StationFixture.LogCount("SELECT COUNT(ID) - COUNT(DISTINCT ID) FROM IDS"))
