@@ -247,18 +247,23 @@ Public Class ViewerTests
         Standby()
         Dim file As String = NewFile(".bravania")
         Dim exported, imported As Decimal
+        Dim datesBefore, datesAfter As Integer
         Answer(Sub(f)
                    Dim nud As NumericUpDown = Ctl(Of NumericUpDown)(f, "nudCalGas")
                    exported = nud.Value
+                   datesBefore = Ctl(Of DataGridView)(f, "dgvDates").Rows.Count
                    Ctl(Of Button)(f, "btnExportBRAVANIAFile").PerformClick()
                    nud.Value = If(exported = nud.Minimum, exported + 1, exported - 1)
                    Ctl(Of Button)(f, "btnImportBRAVANIAFile").PerformClick()
                    imported = nud.Value
+                   datesAfter = Ctl(Of DataGridView)(f, "dgvDates").Rows.Count
                    f.Close()
                End Sub, file & "|Save", file & "|Open")
         Ctl(Of Button)(g_MainForm, "btnBRAVANIA").PerformClick()
         Assert.True(IO.File.Exists(file), "no settings file written")
         Assert.Equal(exported, imported)
+        ' The imported dates take the place of those in the grid.
+        Assert.Equal(datesBefore, datesAfter)
     End Sub
 End Class
 
