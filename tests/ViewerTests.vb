@@ -148,6 +148,23 @@ Public Class ViewerTests
         tree.SelectedNode = leaf.Parent
         tree.SelectedNode = leaf
         Assert.Equal(before - 1, list.Items.Count)
+
+        ' Deleting a month of snapshots keeps a benzene snapshot of that month, which shares the
+        ' SNAPSHOT table.
+        Dim con As New General.OleDbCon(g_Setting.DataLocation, "", 1000, 10)
+        con.ExecuteSql("INSERT INTO LOG_HEAD (SEQNO, SERIALNO, TYPES, MODEL, DATES, NAMES) SELECT 9101, SERIALNO, 16, MODEL, DATES, ? FROM LOG_HEAD" &
+                       " WHERE SEQNO = (SELECT MIN(SEQNO) FROM LOG_HEAD WHERE TYPES = 11 AND SERIALNO LIKE 'GX6K1002%')", "bnz_GX6K1002")
+        con.ExecuteSql("INSERT INTO SNAPSHOT (SEQNO, RELNO, SERIALNO, DATES) SELECT 9101, 9101, SERIALNO, DATES FROM LOG_HEAD WHERE SEQNO = 9101")
+        con.Disconnect()
+        Dim benzene As String = "SELECT COUNT(*) FROM SNAPSHOT s, LOG_HEAD h WHERE s.RELNO = h.SEQNO AND h.TYPES = 16 AND h.SERIALNO LIKE 'GX6K1002%'"
+        Dim benzeneBefore As Integer = StationFixture.LogCount(benzene)
+        Assert.NotEqual(0, benzeneBefore)
+        tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).First(Function(n) Trim(n.Text) = "GX6K1002").Nodes.Cast(Of TreeNode).First(Function(n) n.Text = g_ClsAppMessage.GetMessage("String070"))
+        list.Items(0).Selected = True
+        Answer(g_Setting.Password & "|OK", "OK")
+        Raise(list, "OnKeyDown", altD)
+        Assert.Equal(0, StationFixture.LogCount("SELECT COUNT(*) FROM SNAPSHOT s, LOG_HEAD h WHERE s.RELNO = h.SEQNO AND h.TYPES = 11 AND h.SERIALNO LIKE 'GX6K1002%'"))
+        Assert.Equal(benzeneBefore, StationFixture.LogCount(benzene))
         log.Close()
     End Sub
 
