@@ -497,10 +497,9 @@ Partial Public Class frmDevice6000
                     End If
 
                     ' A line without a comma leaves column 1 of its row empty. The file's first
-                    ' field is ignored, and the grid row comes from
-                    ' the line's position in the file. Fields after the first are rejoined with
-                    ' commas, so an unquoted comma written by export in column 1 survives the round
-                    ' trip.
+                    ' field is ignored, and the grid row comes from the line's position in the
+                    ' file. Fields after the first are rejoined with commas, so an unquoted comma
+                    ' written by export in column 1 survives the round trip.
                     l_Array = l_Line.Split(","c)
                     dgvStation.Item(1, Counter).Value = If(l_Array.Length > 1, l_Array(1), "")
                     For l_Vals = 2 To l_Array.Length - 1
