@@ -720,7 +720,7 @@ Public MustInherit Class BaseCommunication
       End If
 
       ' Waits until no other text exchange has a reply outstanding. m_sendOK is set back to True
-      ' only after a read loop ends.
+      ' after a read loop ends, or when the exchange fails with an exception.
       Do
         If m_sendOK Then Exit Do
         System.Threading.Thread.Sleep(10)
@@ -812,9 +812,11 @@ Public MustInherit Class BaseCommunication
       Return 0
     Catch ex As UnauthorizedAccessException
       g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+      m_sendOK = True
       Return Err.Number
     Catch ex As Exception
       g_AppLog.WriteLine(General.AppLog.EnumLogMode.RELEASE, ex.Message & vbCrLf & ex.StackTrace)
+      m_sendOK = True
       Return Err.Number
     Finally
 

@@ -198,6 +198,8 @@ Partial Public Class CX5
         If subcmd = "C" Then acceptRetry = 40
         Do While True
             If retry > g_Setting.MaxRetry And acceptCode = "RQ,W,0000" Or retry > acceptRetry Then
+                ' A device still busy, or that only acknowledged, when the retries run out has sent no data.
+                If ret = 0 Then ret = -5
                 errMsg = "Command " & cmd & " "
 
                 Select Case ret
@@ -308,6 +310,8 @@ Partial Public Class CX5
         retry = 1
         Do While True
             If retry > g_Setting.MaxRetry Then
+                ' A 24-byte status reply when the retries run out is not the requested data.
+                If ret = 0 Then ret = -5
 
                 errMsg = "Command " & cmd & " "
 

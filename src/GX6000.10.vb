@@ -38,7 +38,7 @@ Partial Public Class GX6000
                 GasLists(msn).Avr = -121
             ElseIf vData(st + 1) = &HFE And vData(st + 2) = &HFE Then
                 GasLists(msn).Avr = -118
-            ElseIf vData(st + 1) = &HFE And vData(st + 2) = &HFE Then
+            ElseIf vData(st + 1) = &HFF And vData(st + 2) = &HFF Then
                 GasLists(msn).Avr = -101
             Else
                 ' Flag bit 0 picks the decimal places from Point_l instead of Points. The value is
@@ -55,7 +55,7 @@ Partial Public Class GX6000
                 GasLists(msn).Max = -121
             ElseIf vData(st + 3) = &HFE And vData(st + 4) = &HFE Then
                 GasLists(msn).Max = -118
-            ElseIf vData(st + 3) = &HFE And vData(st + 4) = &HFE Then
+            ElseIf vData(st + 3) = &HFF And vData(st + 4) = &HFF Then
                 GasLists(msn).Max = -101
             Else
                 ' Flag bit 1 picks Point_l for the maximum.
@@ -76,7 +76,7 @@ Partial Public Class GX6000
                 GasLists(msn).Min = -121
             ElseIf vData(st + 11) = &HFE And vData(st + 12) = &HFE Then
                 GasLists(msn).Min = -118
-            ElseIf vData(st + 11) = &HFE And vData(st + 12) = &HFE Then
+            ElseIf vData(st + 11) = &HFF And vData(st + 12) = &HFF Then
                 GasLists(msn).Min = -101
             Else
                 ' Flag bit 2 picks Point_l for the minimum.

@@ -286,8 +286,9 @@ Partial Public Class GX6000
             Return 0
         Catch ex As Exception
             g_AppLog.WriteLine(AppLog.EnumLogMode.RELEASE, ex.Message & ControlChars.NewLine & ex.StackTrace)
-            ' Any failure rolls back and returns -9. Success returns 0.
-            logOleDB.RollbackSubTrans()
+            ' Any failure rolls back the transaction begun at the start and returns -9. Success
+            ' returns 0.
+            If subtrans Then logOleDB.RollbackSubTrans() Else logOleDB.RollbackTrans()
             Return -9
         Finally
             FileClose(FileNo)

@@ -260,6 +260,8 @@ Partial Public Class GX6000
             '終了処理
             If retryCmdCount > g_Setting.MaxRetry And flag_col = "RQ,W,0000" _
                 Or retryCmdCount > maxRetryCmd Then
+                ' A device still busy, or that only acknowledged, when the retries run out has sent no data.
+                If ret = 0 Then ret = -5
 
                 TmpMsg = "Command " & cmd & " "
                 Select Case ret
@@ -425,6 +427,8 @@ Partial Public Class GX6000
         Do
             '終了処理
             If retryCmdCount > g_Setting.MaxRetry Then
+                ' A 24-byte status reply when the retries run out is not the requested data.
+                If ret = 0 Then ret = -5
                 TmpMsg = "Command " & cmd & " "
                 Select Case ret
 

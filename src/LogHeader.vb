@@ -650,7 +650,7 @@ Public Class LogHeader
             End If
         End If
 
-        If Me.lvwSensor.Columns.Count > 1 Then
+        If Me.lvwSensor.Columns.Count > 2 Then
             g_ClsOther.PickupNumeric(Me.lvwSensor.Columns.Item(2).Text, buf, Unit)
             m_frmCertificate.lblGas2Range.Text = "*"
             Alarm = ""
@@ -683,7 +683,7 @@ Public Class LogHeader
             End If
         End If
 
-        If Me.lvwSensor.Columns.Count > 2 Then
+        If Me.lvwSensor.Columns.Count > 3 Then
             g_ClsOther.PickupNumeric(Me.lvwSensor.Columns.Item(3).Text, buf, Unit)
             m_frmCertificate.lblGas3Range.Text = "*"
             Alarm = ""
@@ -716,7 +716,7 @@ Public Class LogHeader
             End If
         End If
 
-        If Me.lvwSensor.Columns.Count > 3 Then
+        If Me.lvwSensor.Columns.Count > 4 Then
             g_ClsOther.PickupNumeric(Me.lvwSensor.Columns.Item(4).Text, buf, Unit)
             m_frmCertificate.lblGas4Range.Text = "*"
             Alarm = ""
@@ -749,7 +749,7 @@ Public Class LogHeader
             End If
         End If
 
-        If Me.lvwSensor.Columns.Count > 4 Then
+        If Me.lvwSensor.Columns.Count > 5 Then
             g_ClsOther.PickupNumeric(Me.lvwSensor.Columns.Item(5).Text, buf, Unit)
             m_frmCertificate.lblGas5Range.Text = "*"
             Alarm = ""
@@ -782,7 +782,7 @@ Public Class LogHeader
             End If
         End If
 
-        If Me.lvwSensor.Columns.Count > 5 Then
+        If Me.lvwSensor.Columns.Count > 6 Then
             g_ClsOther.PickupNumeric(Me.lvwSensor.Columns.Item(6).Text, buf, Unit)
             m_frmCertificate.lblGas6Range.Text = "*"
             Alarm = ""

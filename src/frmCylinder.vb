@@ -525,6 +525,7 @@ Partial Public Class frmCylinder
     Private Function RecoverBRAVANIA() As Integer
         Dim strMsg As String
         Dim intRet As Integer
+        Dim intResult As Integer = 0
         Dim blnRet As Boolean
         Dim i As Integer
 
@@ -534,6 +535,8 @@ Partial Public Class frmCylinder
             If intRet <> 0 Then
                 strMsg = g_ClsStringHandler.FormatMessage( _
                         g_ClsAppMessage.GetMessage("Message573"), "1", "", "")
+                g_MainForm.WriteLogList(1, strMsg)
+                intResult = intRet
             End If
         Next
 
@@ -542,12 +545,16 @@ Partial Public Class frmCylinder
             If intRet <> 0 Then
                 strMsg = g_ClsStringHandler.FormatMessage( _
                         g_ClsAppMessage.GetMessage("Message573"), "1", "", "")
+                g_MainForm.WriteLogList(1, strMsg)
+                intResult = intRet
             End If
             ' Solenoid情報のリード
             intRet = g_Cradles(0).InletOnOffRead(i)
             If intRet <> 0 Then
                 strMsg = g_ClsStringHandler.FormatMessage( _
                         g_ClsAppMessage.GetMessage("Message573"), "1", "", "")
+                g_MainForm.WriteLogList(1, strMsg)
+                intResult = intRet
             End If
 
             ' Actual Gas ON/OFF情報のリード
@@ -556,13 +563,15 @@ Partial Public Class frmCylinder
                 If intRet <> 0 Then
                     strMsg = g_ClsStringHandler.FormatMessage( _
                             g_ClsAppMessage.GetMessage("Message573"), "1", "", "")
+                    g_MainForm.WriteLogList(1, strMsg)
+                    intResult = intRet
 
                 End If
             End If
         Next
         UpdateCylinder()
 
-        Return 0
+        Return intResult
     End Function
 
 

@@ -382,12 +382,14 @@ Partial Public Class frmMain
             '----------------------------------------------------------------
             Dim strline = "" & Chr(&H2) & "0101Y0,R," & Chr(&H3) & "06" & Chr(&H4)
 
-            ' This repeats every second with no limit until the reply has "20" at offset 10; a
-            ' reply shorter than 12 characters makes Substring throw, which ends probing through
-            ' the Catch.
+            ' This repeats every second until the reply has "20" at offset 10; after MaxRetry
+            ' more tries the port is not taken as a station. A reply shorter than 12 characters
+            ' makes Substring throw, which ends probing through the Catch.
             Do
                 CmdSend(newSerial, strline, retstr)
                 If retstr.Substring(10, 2) = "20" Then Exit Do
+                i = i + 1
+                If i > g_Setting.MaxRetry Then Return False
                 Threading.Thread.Sleep(1000)
                 Application.DoEvents()
             Loop

@@ -73,6 +73,7 @@ Partial Public Class frmMain
                     LVI.SubItems(Me.chdStatus.Index).Text = Status
 
                     ' If the selected device not in a cradle, don't do nothing.
+                    If Cradle Is Nothing Then Continue For
                     SlaveNoStr = CStr(Cradle.SlaveNo).PadLeft(2, " "c)
 
                     ' Display the cradle slave number and selected device status on list view item.

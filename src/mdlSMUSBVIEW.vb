@@ -253,7 +253,7 @@ Public Module mdlSMUSBVIEW
                                         bb = "---" & ControlChars.Tab & bb
                                         bc = "---" & ControlChars.Tab & bc
 
-                                        Sl = "---" & ControlChars.Tab & bc
+                                        Sl = "---" & ControlChars.Tab & Sl
                                     Else
                                         gas = gas & ControlChars.Tab & "---"
                                         rs = rs & ControlChars.Tab & "---"

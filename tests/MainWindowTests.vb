@@ -256,6 +256,13 @@ Public Class MainWindowTests
         Assert.True(first.SequenceEqual(first.OrderBy(Function(s) s, StringComparer.Ordinal)) OrElse first.SequenceEqual(first.OrderByDescending(Function(s) s, StringComparer.Ordinal)))
         second.Reverse()
         Assert.Equal(first, second)
+
+        ' A docked detector's row that names no cradle leaves the rows after it refreshed.
+        Dim docked = List().Items.Cast(Of ListViewItem)().Where(Function(i) SerialOf(i) = "GX6K1001" OrElse SerialOf(i) = "GX6K1002").ToList()
+        docked(0).SubItems(CType(Part(g_MainForm, "chdCradleSno"), ColumnHeader).Index).Text = ""
+        docked(1).Text = ""
+        g_MainForm.RefreshDeviceListStatus_()
+        Assert.StartsWith("[", docked(1).Text)
     End Sub
 End Class
 

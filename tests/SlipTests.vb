@@ -42,6 +42,11 @@ Public Class SlipTests
                 "PASS/FAIL?   :" & vbTab & "PASS" & vbTab & "PASS" & vbTab & "PASS" & vbCrLf &
                 "SENSOR LIFE  :" & vbTab & "****" & vbTab & "****" & vbTab & "****" & vbCrLf & vbCrLf
         Next
+        ' An alarm check of two gases keeps each gas's sensor life.
+        log &= "MODEL        :" & vbTab & "CX-5" & vbCrLf & "SERIAL NO    :" & vbTab & "CX5A7003" & vbCrLf &
+            "DATE TIME    :" & vbTab & "2026/11/22" & vbTab & "10:00:00" & vbCrLf & "ITEM         :" & vbTab & "ALARM CHECK" & vbCrLf &
+            "TEST TYPE    :" & vbTab & "O2" & vbTab & "H2S" & vbCrLf & "TEST RESULT  :" & vbTab & "ALARM" & vbTab & "ALARM" & vbCrLf &
+            "PASS/FAIL?   :" & vbTab & "PASS" & vbTab & "PASS" & vbCrLf & "SENSOR LIFE  :" & vbTab & "80" & vbTab & "90" & vbCrLf & vbCrLf
         Dim folder As String = Path.Combine(StartupDirectory, "usb") & "/"
         Directory.CreateDirectory(folder)
         File.WriteAllText(folder & "BRVLOG_DS050000007_01.txt", log)
@@ -49,6 +54,7 @@ Public Class SlipTests
         ReadLog(folder, "BRVLOG_DS050000007_01.txt")
 
         Assert.Equal(2, StationFixture.LogCount("SELECT COUNT(*) FROM USB WHERE SERIALNO LIKE 'CX5S700%'"))
+        Assert.Equal(1, StationFixture.LogCount("SELECT COUNT(*) FROM USB WHERE SERIALNO LIKE 'CX5A7003%' AND SENSOR_LIFE2 = '80' AND SENSOR_LIFE3 = '90'"))
     End Sub
 
     <Fact> Public Sub TheCertificatePrintsAShortUnitWithoutItsBracket()
@@ -69,6 +75,21 @@ Public Class SlipTests
 
         Assert.Equal("50 ppm", certificate.Controls.Find("lblGas1Cons", True)(0).Text)
         Assert.Equal("12.0 %", certificate.Controls.Find("lblGas2Cons", True)(0).Text)
+        certificate.Dispose()
+        header.Dispose()
+
+        ' A log of a single gas: one sensor column.
+        header = New LogHeader With {.BravaniaUsb = -1}
+        sensors = CType(header.Controls.Find("lvwSensor", True)(0), ListView)
+        sensors.Columns.Add("Gas Name")
+        sensors.Columns.Add("CO(ppm)")
+        For Each row As String In {"Test Gas,50", "Before Cal,47", "After Cal,50", "Pass/Fail?,PASS"}
+            sensors.Items.Add(New ListViewItem(row.Split(","c)))
+        Next
+        certificate = New frmCertificate
+        GetType(LogHeader).GetField("m_frmCertificate", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(header, certificate)
+        GetType(LogHeader).GetMethod("SDMdata", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(header, Nothing)
+        Assert.Equal("50 ppm", certificate.Controls.Find("lblGas1Cons", True)(0).Text)
         certificate.Dispose()
         header.Dispose()
     End Sub

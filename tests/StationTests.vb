@@ -1,3 +1,4 @@
+Imports System.Reflection
 Imports System.Windows.Forms
 Imports DockingPC2
 
@@ -19,6 +20,31 @@ Public Class StationTests
     <Fact> Public Sub DownloadsTheLogsOfADockedDetectorIntoTheDatabase()
         m_Station.WaitForStation()
         Assert.True(StationFixture.WaitFor(Function() StationFixture.LogCount("SELECT COUNT(*) FROM LOG_HEAD WHERE SERIALNO LIKE 'GX6K1001%' AND TYPES = 1") > 0, 180), "no interval log downloaded")
+
+        ' An interval log's trailer whose average, maximum and minimum carry the FF FF limit code.
+        Dim dev As New GX6000
+        Dim trailer(40) As Byte
+        For i As Integer = 0 To 40
+            trailer(i) = &HDD
+        Next
+        trailer(4) = Asc(" ")
+        For Each i As Integer In {5, 6, 7, 8, 15, 16}
+            trailer(i) = &HFF
+        Next
+        trailer(23) = 0
+        trailer(24) = Asc("f")
+        dev.SetTrailer(trailer, 0, Nothing)
+        Dim gas As Object = CType(GetType(GX6000).GetField("GasLists", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dev), Array).GetValue(0)
+        For Each limit As String In {"Avr", "Max", "Min"}
+            Assert.Equal(-101.0F, gas.GetType().GetField(limit).GetValue(gas))
+        Next
+
+        ' A history file that cannot be read, outside a transaction of the caller's, leaves none open.
+        Dim con As New General.OleDbCon(g_Setting.DataLocation, "", 1000, 10)
+        Assert.Equal(-9, GetType(GX6000).GetMethod("CalibrationHistoryFileRead", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(dev, New Object() {"", #12/31/1899#, #12/31/1899#, con, "/nonexistent/CAL.HST", False}))
+        con.BeginTrans()
+        con.RollbackTrans()
+        con.Disconnect()
     End Sub
 
     <Theory>
