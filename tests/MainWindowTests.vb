@@ -261,7 +261,7 @@ Public Class MainWindowTests
         Dim docked = List().Items.Cast(Of ListViewItem)().Where(Function(i) SerialOf(i) = "GX6K1001" OrElse SerialOf(i) = "GX6K1002").ToList()
         docked(0).SubItems(CType(Part(g_MainForm, "chdCradleSno"), ColumnHeader).Index).Text = ""
         docked(1).Text = ""
-        g_MainForm.RefreshDeviceListStatus_()
+        Answering(Sub() g_MainForm.RefreshDeviceListStatus_())
         Assert.StartsWith("[", docked(1).Text)
     End Sub
 End Class
